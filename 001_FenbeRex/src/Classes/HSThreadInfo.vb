@@ -1,0 +1,10 @@
+Namespace Classes
+Public Class HSThreadInfo
+    Public ThreadType As String = ""
+    Public ThreadName As String = ""
+    Public ThreadDate As Date '(when thread first started)
+    Public ThreadState As String = ""
+    Public OriginalName As String = ""
+    Public ManagedThreadID As Integer = -1
+End Class
+End Namespace

@@ -1,0 +1,218 @@
+/*
+ * Connects .NET handlers for the script control's Error and Timeout events to its COM connection
+ * point. The constructor keeps the control's connection-point container. The first add finds the
+ * connection point and creates the sink list; each add advises a new sink helper carrying one
+ * delegate and saves its cookie. Each remove unadvises the first sink whose delegate for that
+ * event matches. When the last remaining sink goes, the connection point is released and both
+ * fields are nulled, so a later add starts again from Init; adds and removes lock on the instance.
+ */
+namespace MSScriptControl
+{
+    internal sealed partial class DScriptControlSource_EventProvider : MSScriptControl.DScriptControlSource_Event, System.IDisposable
+    {
+        private System.Runtime.InteropServices.ComTypes.IConnectionPointContainer
+            m_ConnectionPointContainer;
+        /// <summary>
+        /// Holds every advised sink for both events; null before the first add and after the last
+        /// remove.
+        /// </summary>
+        private System.Collections.ArrayList m_aEventSinkHelpers;
+        private System.Runtime.InteropServices.ComTypes.IConnectionPoint m_ConnectionPoint;
+        private void Init ()
+        {
+            System.Runtime.InteropServices.ComTypes.IConnectionPoint connectionPointLocal = null;
+            // Event interface ID given as sixteen raw bytes. The connection point found for it is
+            // shared by Error and Timeout subscriptions.
+            System.Guid riid = new System.Guid(new byte[] { (byte) 96, (byte) 125, (byte) 22,
+                (byte) 139, (byte) 5, (byte) 134, (byte) 208, (byte) 17,
+                (byte) 171, (byte) 203, (byte) 0, (byte) 160, (byte) 201,
+                (byte) 15, (byte) 255, (byte) 192 });
+            this.m_ConnectionPointContainer.FindConnectionPoint(ref riid,
+                out connectionPointLocal);
+            this.m_ConnectionPoint =
+                (System.Runtime.InteropServices.ComTypes.IConnectionPoint)
+                connectionPointLocal;
+            // Created only alongside the connection point, so the two fields are either both null
+            // or both set.
+            this.m_aEventSinkHelpers = new System.Collections.ArrayList();
+        }
+        /// <summary>
+        /// Adding the same handler twice advises two sinks, and two removes are needed to take both
+        /// out.
+        /// </summary>
+        public void add_Error (
+            MSScriptControl.DScriptControlSource_ErrorEventHandler param0)
+        {
+            System.Threading.Monitor.Enter(this);
+            try
+            {
+                if ((this.m_ConnectionPoint == null))
+                {
+                    this.Init();
+                }
+                MSScriptControl.DScriptControlSource_SinkHelper sinkHelper = new
+                    MSScriptControl.DScriptControlSource_SinkHelper();
+                int cookie = 0;
+                // If Advise throws, the cookie and delegate are not stored and the sink is not
+                // listed, while finally still exits the lock.
+                this.m_ConnectionPoint.Advise(sinkHelper, out cookie);
+                sinkHelper.m_dwCookie = cookie;
+                sinkHelper.m_ErrorDelegate = param0;
+                this.m_aEventSinkHelpers.Add(sinkHelper);
+            }
+            finally
+            {
+                System.Threading.Monitor.Exit(this);
+            }
+        }
+        /// <summary>
+        /// Nothing changes when no Error sink equals the argument, or when no handler has been
+        /// added since the last full release.
+        /// </summary>
+        public void remove_Error (
+            MSScriptControl.DScriptControlSource_ErrorEventHandler param0)
+        {
+            System.Threading.Monitor.Enter(this);
+            try
+            {
+                if ((this.m_aEventSinkHelpers != null))
+                {
+                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int _index_a = 0;
+                    if ((0 < _eventSinkCount))
+                    {
+                        do
+                        {
+                            MSScriptControl.DScriptControlSource_SinkHelper _local =
+                                ((MSScriptControl.DScriptControlSource_SinkHelper)
+                                m_aEventSinkHelpers[_index_a]);
+                            // Sinks from add_Timeout have a null Error field and are skipped.
+                            if (((_local.m_ErrorDelegate != null) && ((_local.m_ErrorDelegate.
+                                Equals(param0)
+                                ? 1
+                                : 0) != 0)))
+                            {
+                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_ConnectionPoint.Unadvise(
+                                    _local.m_dwCookie);
+                                // The count was taken before RemoveAt. A count of 2 or more means
+                                // other sinks still use the connection point; exactly 1 means this
+                                // was the last, so it is released.
+                                if ((_eventSinkCount > 1))
+                                {
+                                    return;
+                                }
+                                System.Runtime.InteropServices.Marshal.
+                                    ReleaseComObject(this.m_ConnectionPoint);
+                                this.m_ConnectionPoint = null;
+                                this.m_aEventSinkHelpers = null;
+                                return;
+                            }
+                            _index_a++;
+                        } 
+                        while ((_index_a < _eventSinkCount));
+                    }
+                }
+            }
+            finally
+            {
+                System.Threading.Monitor.Exit(this);
+            }
+        }
+        /// <summary>
+        /// Shares the list and connection point with add_Error, so no second lookup happens if an
+        /// Error handler is already advised.
+        /// </summary>
+        public void add_Timeout (
+            MSScriptControl.DScriptControlSource_TimeoutEventHandler param0)
+        {
+            System.Threading.Monitor.Enter(this);
+            try
+            {
+                if ((this.m_ConnectionPoint == null))
+                {
+                    this.Init();
+                }
+                MSScriptControl.DScriptControlSource_SinkHelper sinkHelper = new
+                    MSScriptControl.DScriptControlSource_SinkHelper();
+                int cookie = 0;
+                this.m_ConnectionPoint.Advise(sinkHelper, out cookie);
+                sinkHelper.m_dwCookie = cookie;
+                sinkHelper.m_TimeoutDelegate = param0;
+                this.m_aEventSinkHelpers.Add(sinkHelper);
+            }
+            finally
+            {
+                System.Threading.Monitor.Exit(this);
+            }
+        }
+        /// <summary>
+        /// Example: with one Error and one Timeout handler advised, removing the Timeout one sees a
+        /// count of 2, unadvises it and returns, keeping the connection point for the Error sink.
+        /// </summary>
+        public void remove_Timeout (
+            MSScriptControl.DScriptControlSource_TimeoutEventHandler param0)
+        {
+            System.Threading.Monitor.Enter(this);
+            try
+            {
+                if ((this.m_aEventSinkHelpers != null))
+                {
+                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int _index_a = 0;
+                    if ((0 < _eventSinkCount))
+                    {
+                        do
+                        {
+                            MSScriptControl.DScriptControlSource_SinkHelper _local =
+                                ((MSScriptControl.DScriptControlSource_SinkHelper)
+                                m_aEventSinkHelpers[_index_a]);
+                            if (((_local.m_TimeoutDelegate != null) && 
+                                ((_local.m_TimeoutDelegate.Equals(param0)
+                                ? 1
+                                : 0) != 0)))
+                            {
+                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_ConnectionPoint.Unadvise(
+                                    _local.m_dwCookie);
+                                if ((_eventSinkCount > 1))
+                                {
+                                    return;
+                                }
+                                // After this, a new add calls Init again, which looks the
+                                // connection point up from the container kept by the constructor.
+                                System.Runtime.InteropServices.Marshal.
+                                    ReleaseComObject(this.m_ConnectionPoint);
+                                this.m_ConnectionPoint = null;
+                                this.m_aEventSinkHelpers = null;
+                                return;
+                            }
+                            _index_a++;
+                        } 
+                        while ((_index_a < _eventSinkCount));
+                    }
+                }
+            }
+            finally
+            {
+                System.Threading.Monitor.Exit(this);
+            }
+        }
+        /// <summary>
+        /// The argument must expose the connection-point container interface or the cast throws.
+        /// Nothing is advised until an add runs.
+        /// </summary>
+        public DScriptControlSource_EventProvider (object param0)
+        {
+            this.m_ConnectionPointContainer =
+                (System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)
+                param0;
+        }
+        public void Dispose ()
+        {
+            this.Finalize();
+            // Keeps the runtime from finalizing this instance later.
+            System.GC.SuppressFinalize(this);
+        }
+    }
+}

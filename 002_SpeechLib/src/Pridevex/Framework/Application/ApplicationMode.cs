@@ -1,0 +1,7 @@
+namespace Pridevex.Framework.Application;
+
+public enum ApplicationMode
+{
+    Console,
+    GUI
+}

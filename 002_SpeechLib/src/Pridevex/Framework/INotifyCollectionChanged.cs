@@ -1,0 +1,8 @@
+using System;
+
+namespace Pridevex.Framework;
+
+public interface INotifyCollectionChanged
+{
+    event EventHandler<NotifyCollectionChangedEventArgs> CollectionChanged;
+}
