@@ -436,7 +436,7 @@ ByVal lpFileName As String) As Int32
 
         ' The device list is cleared before loading, so running the conversion a second time does
         ' not add the same devices twice.
-        DV_Request(DeviceList_Request.z_Clear_Device_List, 0) 'clear the devices list
+        DV_Request(Module1.DeviceList_Request.z_Clear_Device_List, 0) 'clear the devices list
 
         ' -------------------------------------------
         ' Read in Devices!
@@ -941,7 +941,7 @@ ByVal lpFileName As String) As Int32
                 End If
 
                 dev.CustomStatus.ItemStatus = New Collection
-                DV_Request(DeviceList_Request.Add_Device, dev)
+                DV_Request(Module1.DeviceList_Request.Add_Device, dev)
 
             Next
             WriteMon(step_string, rows.ToString & " total devices loaded.")
@@ -1836,7 +1836,7 @@ skip_actions:
 
                 'back here when something is wrong with this event then continue
 eval_next:
-                EV_Request(EventList_Request.Add_Event, tev)
+                EV_Request(Module1.EventList_Request.Add_Event, tev)
             Next 'next event
 
             WriteMon(step_string, tev_count.ToString & " total events loaded.")
@@ -1875,7 +1875,7 @@ cleanup:
         ' An empty device list or a blank name returns Nothing without enumerating.
         If DeviceListSL.Count = 0 Or loc_name.Trim = "" Then Return Nothing
         Try
-            Dim de As clsDeviceEnumeration = CType(DV_Request(DeviceList_Request.Get_Enumerator, 0), clsDeviceEnumeration)
+            Dim de As clsDeviceEnumeration = CType(DV_Request(Module1.DeviceList_Request.Get_Enumerator, 0), clsDeviceEnumeration)
 
             Do While (de.Finished = False)
                 dv = de.GetNext
@@ -1966,7 +1966,7 @@ cleanup:
             ' enumerator goes round again with a fresh enumerator.
             Do
                 Try
-                    Dim e As clsEventEnumeration = CType(EV_Request(EventList_Request.Get_Enumerator, 0), clsEventEnumeration)
+                    Dim e As clsEventEnumeration = CType(EV_Request(Module1.EventList_Request.Get_Enumerator, 0), clsEventEnumeration)
                     ' Events are added to the list only at eval_next, after their actions are
                     ' read. So only events loaded before the current one can match here; the
                     ' current event and later ones cannot.

@@ -24,14 +24,14 @@ Namespace Classes
         COMMAND_VALUE_INCREMENT = 20
         COMMAND_VALUE_DECREMENT = 24
     End Enum
-    Enum device_dimto_value
+    Public Enum device_dimto_value
         DIMTO_RELATIVE = 0
         DIMTO_ABSOLUTE = 1
         DIMTO_ABSOLUTE_BRIGHT = 2
     End Enum
 
 
-    Enum trigger_type_values
+    Public Enum trigger_type_values
         TYPE_TIME = 0
         TYPE_SUNRISE = 1
         TYPE_SUNSET = 2
@@ -49,7 +49,7 @@ Namespace Classes
         TYPE_MANUAL_WCOND = 14
     End Enum
 
-    Enum action_type_value
+    Public Enum action_type_value
         ACTION_DEVICE = 1
         ACTION_RUN_EVENT = 2
         ACTION_SPEAK = 3
@@ -99,7 +99,7 @@ Namespace Classes
     ''' No member has an explicit value, so these count up from 0 in declaration order (OFF = 0,
     ''' LOWER_COOL_SETPOINT = 11). Inserting or reordering a member changes every number after it.
     ''' </summary>
-    Enum action_thermostat_value
+    Public Enum action_thermostat_value
         ACTION_THERM_SETMODE_OFF
         ACTION_THERM_SETMODE_HEAT
         ACTION_THERM_SETMODE_COOL
@@ -117,7 +117,7 @@ Namespace Classes
     ''' <summary>
     ''' NO_ACTION is 0, so an unset variable of this type means no action.
     ''' </summary>
-    Enum phone_action_values
+    Public Enum phone_action_values
         NO_ACTION = 0
         SET_RINGS_TO_ANSWER = 1
         SET_DEFAULT_GREETING = 2

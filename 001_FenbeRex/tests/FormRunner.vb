@@ -1,0 +1,41 @@
+Imports System.Threading
+
+''' <summary>
+''' Runs the program's own form code on one thread with a message loop, and answers each message box
+''' it opens as a user would, with OK.
+''' </summary>
+Module FormRunner
+    Public Sub RunOnUi(ByVal action As Action)
+        Dim failure As Exception = Nothing
+        Dim ui As New Thread(Sub()
+                                 Try
+                                     Dim answer As New System.Windows.Forms.Timer With {.Interval = 100}
+                                     AddHandler answer.Tick, Sub()
+                                                                 For Each box As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                                     If box.GetType().Name.Contains("MessageBox") Then box.DialogResult = DialogResult.OK
+                                                                 Next
+                                                             End Sub
+                                     answer.Start()
+                                     action()
+                                     answer.Dispose()
+                                 Catch ex As Exception
+                                     failure = ex
+                                 End Try
+                             End Sub)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.Start()
+        ui.Join()
+        If failure IsNot Nothing Then Throw New Exception("on the form's thread", failure)
+    End Sub
+
+    ''' <summary>
+    ''' A fresh folder holding a copy of a test database.
+    ''' </summary>
+    Public Function CopyOfData(ByVal name As String) As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim file As String = Path.Combine(dir, name)
+        IO.File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name), file)
+        Return file
+    End Function
+End Module
