@@ -1,5 +1,7 @@
 Imports System.Threading
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs the program's own form code on one thread with a message loop, and answers each message box
 ''' it opens as a user would, with OK.
