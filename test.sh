@@ -3,6 +3,6 @@
 # for example: xvfb-run -a ./test.sh
 set -e
 cd "$(dirname "$0")"
-for project in 001_FenbeRex/tests; do
+for project in 001_FenbeRex/tests 002_SpeechLib/tests; do
     dotnet test "$project"
 done

@@ -35,7 +35,7 @@ Public Class ConvertTests
     End Sub
 
     <Fact>
-    Public Sub LoadConfigDB_refuses_what_it_cannot_read_and_resolves_run_event_references()
+    Public Sub LoadConfigDB_refuses_what_it_cannot_read_and_loads_devices_and_run_event_references()
         Dim mdb As String = CopyOfData("hs2.mdb")
         Dim newer As String = CopyOfData("hs2_v47.mdb")
         RunOnUi(Sub()
@@ -51,6 +51,8 @@ Public Class ConvertTests
                     Dim run_refs = poll.actions.Cast(Of EventActionClass)().Where(Function(a) a.action_type = action_type_value.ACTION_RUN_EVENT).Select(Function(a) a.run_event_ref)
                     ' "Lights||Morning||77" names an event already loaded, "Lights||Later||77" none.
                     Assert.Equal({1, 77}, run_refs)
+                    ' The device's command-class text reads back through the library's Types.
+                    Assert.Equal("SwitchBinary, SwitchMultiLevel, Battery", CType(DeviceListSL("K1"), DeviceClass).ZWave_Classes_Get_Names)
                 End Sub)
     End Sub
 End Class

@@ -1,11 +1,106 @@
 /*
  * The Z-Wave command classes. Types holds their one-byte ids, the same list as 001's
- * ZW_Command_Classes_OLD with one name for each id.
+ * ZW_Command_Classes_OLD with one name for each id; the commands of each class and their
+ * parameters come from CommandClasses.txt, shipped inside the library.
  */
+using System;
+using System.Collections.Generic;
+using System.IO;
+
 namespace Pridevex.ZWave
 {
 	public partial class CommandClasses
 	{
+		/// <summary>The names the commands of the classes go by.</summary>
+		public enum CommandTypes
+		{
+			Set, Get, Report, TransferGroup, TransferGroupName, TransferScene, TransferSceneName, Busy, RejectedRequest, StartLevelChange, StopLevelChange, On, Off, SupportedGet, SupportedReport, ChangedGet, ChangedReport, OverrideSet, OverrideGet, OverrideReport, Encap, OperationSet, OperationGet, OperationReport, ConfigurationSet, ConfigurationGet, ConfigurationReport, UsersNumberGet, UsersNumberReport, TestNodeSet, TestNodeGet, TestNodeReport, NameSet, NameGet, NameReport, LocationSet, LocationGet, LocationReport, Hail, IntervalSet, IntervalGet, IntervalReport, Notification, NoMoreInformation, Remove, GroupingsGet, GroupingsReport, CommandClassGet, CommandClassReport, TimeGet, TimeReport, DateGet, DateReport, SchemeGet, SchemeReport, NetworkKeySet, NetworkKeyVerify, SchemeInherit, NonceGet, NonceReport, MessageEncapsulation, MessageEncapsulationNonceGet
+		}
+
+		/// <summary>One parameter of a command. Size is its length in bytes, 0 for the rest of the payload.</summary>
+		public class Parameter
+		{
+			public string Name { get; internal set; }
+			public int Size { get; internal set; }
+			/// <summary>An earlier parameter whose low three bits give this one's size, or null.</summary>
+			public string SizeFrom { get; internal set; }
+		}
+
+		public class Command
+		{
+			public byte Key { get; internal set; }
+			public CommandTypes Name { get; internal set; }
+			public List<Parameter> Parameters { get; } = new List<Parameter>();
+		}
+
+		public class CommandClass
+		{
+			public Types Key { get; internal set; }
+			public List<Command> Commands { get; } = new List<Command>();
+
+			/// <summary>Returns null when the class has no command with this key.</summary>
+			public Command FindCommandByKey(byte key)
+			{
+				return Commands.Find(c => c.Key == key);
+			}
+
+			public Command FindCommandByName(CommandTypes name)
+			{
+				return Commands.Find(c => c.Name == name);
+			}
+		}
+
+		private static readonly List<CommandClass> mClasses = Load();
+
+		/// <summary>Returns null for an id that no class in CommandClasses.txt has.</summary>
+		public static CommandClass FindByName(Types key)
+		{
+			return mClasses.Find(c => c.Key == key);
+		}
+
+		private static List<CommandClass> Load()
+		{
+			List<CommandClass> classes = new List<CommandClass>();
+			using (Stream stream = typeof(CommandClasses).Assembly.GetManifestResourceStream("Pridevex.ZWave.CommandClasses.txt"))
+			using (StreamReader reader = new StreamReader(stream))
+			{
+				string line;
+				while ((line = reader.ReadLine()) != null)
+				{
+					if (line.Trim().Length == 0 || line.StartsWith("#"))
+					{
+						continue;
+					}
+					if (!char.IsWhiteSpace(line[0]))
+					{
+						classes.Add(new CommandClass { Key = (Types)Enum.Parse(typeof(Types), line.Trim()) });
+						continue;
+					}
+					string[] words = line.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
+					Command command = new Command
+					{
+						Key = Convert.ToByte(words[0], 16),
+						Name = (CommandTypes)Enum.Parse(typeof(CommandTypes), words[1])
+					};
+					for (int i = 2; i < words.Length; i++)
+					{
+						string[] parts = words[i].Split(':');
+						Parameter parameter = new Parameter { Name = parts[0] };
+						if (parts[1].StartsWith("size("))
+						{
+							parameter.SizeFrom = parts[1].Substring(5, parts[1].Length - 6);
+						}
+						else if (parts[1] != "*")
+						{
+							parameter.Size = int.Parse(parts[1]);
+						}
+						command.Parameters.Add(parameter);
+					}
+					classes[classes.Count - 1].Commands.Add(command);
+				}
+			}
+			return classes;
+		}
 		public enum Types : byte
 		{
 			NoOperation = 0x00,

@@ -120,7 +120,7 @@ namespace Pridevex.ZWave.SerialPortFrame
         // Create a dataframe that can then be send to the Z-Wave device.
         public IDataFrame CreateDataFrame(FrameTypes frameType, byte commandType, params byte[] parameters)
         {
-            DataFrame retVal = new DataFrame();
+            DataFrame retVal = new DataFrame((byte)(parameters == null ? 0 : parameters.Length));
             retVal.Command = commandType;
             retVal.Type = frameType;
             // A null parameters array leaves the payload untouched.

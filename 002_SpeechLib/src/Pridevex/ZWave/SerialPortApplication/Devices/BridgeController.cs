@@ -11,7 +11,6 @@ using System.Collections.Generic;
 
 using Pridevex.ZWave.Exceptions;
 using Pridevex.ZWave.Enums;
-using Pridevex.ZWave.CommandClasses;
 using Pridevex.ZWave.Devices;
 
 namespace Pridevex.ZWave.SerialPortApplication.Devices

@@ -10,7 +10,6 @@ using Pridevex.ZWave.Devices;
 using Pridevex.ZWave.LogFile;
 using Pridevex.ZWave.Events;
 using Pridevex.ZWave.Exceptions;
-using Pridevex.ZWave.CommandClasses;
 using Pridevex.ZWave.Serial;
 
 namespace Pridevex.ZWave.SerialPortApplication.Devices

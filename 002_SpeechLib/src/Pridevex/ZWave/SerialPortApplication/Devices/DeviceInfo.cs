@@ -10,7 +10,6 @@ using System;
 using Pridevex.ZWave.Exceptions;
 using Pridevex.ZWave.Enums;
 using Pridevex.ZWave.Devices;
-using Pridevex.ZWave.CommandClasses;
 
 namespace Pridevex.ZWave.SerialPortApplication.Devices
 {

@@ -7,7 +7,6 @@ using System;
 
 using Pridevex.ZWave.Exceptions;
 using Pridevex.ZWave.Enums;
-using Pridevex.ZWave.CommandClasses;
 using Pridevex.ZWave.Devices;
 
 namespace Pridevex.ZWave.SerialPortApplication.Devices

@@ -7,7 +7,6 @@ using System.Threading;
 using Pridevex.Framework;
 using Pridevex.ZWave;
 using Pridevex.ZWave.Devices;
-using Pridevex.ZWave.CommandClasses;
 using Pridevex.ZWave.Enums;
 using Pridevex.ZWave.Events;
 using Pridevex.ZWave.Exceptions;
@@ -463,7 +462,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
 			List<ParameterValue> pv = null;
 
 			CommandClasses.CommandClass cc = CommandClasses.FindByName((CommandClasses.Types)commandClass);
-			CommandClasses.Command cmd = cc.FindCommandByKey(commandKey);
+			CommandClasses.Command cmd = cc?.FindCommandByKey(commandKey);
 			if (cc != null && cmd != null)
 			{
 				PayloadValues pv1 = new PayloadValues(cc, cmd, cmdBuff);
@@ -1012,7 +1011,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
 			if (data[0] != 0)
 			{
 				CommandClasses.CommandClass cc = CommandClasses.FindByName((CommandClasses.Types)data[0]);
-				CommandClasses.Command cmd = cc.FindCommandByKey(data[1]);
+				CommandClasses.Command cmd = cc?.FindCommandByKey(data[1]);
 				if (cc != null && cmd != null)
 				{
 					LogTopSession();

@@ -1,0 +1,58 @@
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Linq;
+using Pridevex.ZWave;
+using Pridevex.ZWave.Enums;
+using Pridevex.ZWave.Events;
+using Pridevex.ZWave.Logging;
+using Pridevex.ZWave.SerialPortFrame;
+using Xunit;
+using ZWaveWire;
+
+public class FrameTests
+{
+	readonly WireTransport wire = new WireTransport();
+	readonly FrameLayer frames = new FrameLayer();
+	readonly List<FrameReceivedEventArgs> received = new List<FrameReceivedEventArgs>();
+
+	public FrameTests()
+	{
+		frames.Init(wire, new BindingList<LogPacket>());
+		frames.Open("wire");
+		frames.FrameReceived += args => received.Add(args);
+	}
+
+	[Fact]
+	public void A_frame_goes_out_with_its_payload_and_checksum()
+	{
+		frames.Write(frames.CreateDataFrame(FrameTypes.REQUEST, 0x41, 0x05));
+		Assert.Equal(new byte[] { 0x01, 0x04, 0x00, 0x41, 0x05, 0xBF }, wire.Written.Single());
+	}
+
+	[Fact]
+	public void A_received_frame_is_rebuilt_and_acknowledged_and_a_bad_checksum_answered_with_NAK()
+	{
+		wire.Send(0x01, 0x04, 0x01, 0x15, 0x07, 0xE8);
+		Assert.Equal(new byte[] { SerialAPIConstants.ACK }, wire.Written.Last());
+		FrameReceivedEventArgs frame = received.Single();
+		Assert.Equal(0x15, frame.CommandType);
+		Assert.Equal(new byte[] { 0x07 }, frame.Data);
+		Assert.Equal(new byte[] { 0x01, 0x04, 0x01, 0x15, 0x07, 0xE8 }, frame.FrameBuffer);
+
+		wire.Send(0x01, 0x04, 0x01, 0x15, 0x07, 0x00);
+		Assert.Equal(new byte[] { SerialAPIConstants.NAK }, wire.Written.Last());
+		Assert.Single(received);
+	}
+
+	[Fact]
+	public void A_frame_is_resent_on_NAK_and_given_up_after_three_resends()
+	{
+		frames.Write(frames.CreateDataFrame(FrameTypes.REQUEST, 0x15));
+		for (int nak = 0; nak < 4; nak++)
+		{
+			wire.Send(SerialAPIConstants.NAK);
+		}
+		Assert.Equal(4, wire.Written.Count);
+		Assert.All(wire.Written, w => Assert.Equal(new byte[] { 0x01, 0x03, 0x00, 0x15, 0xE9 }, w));
+	}
+}
