@@ -32,14 +32,14 @@ public class FrameTests
 	[Fact]
 	public void A_received_frame_is_rebuilt_and_acknowledged_and_a_bad_checksum_answered_with_NAK()
 	{
-		wire.Send(0x01, 0x04, 0x01, 0x15, 0x07, 0xE8);
+		wire.Send(0x01, 0x04, 0x01, 0x15, 0xFF, 0x10);
 		Assert.Equal(new byte[] { SerialAPIConstants.ACK }, wire.Written.Last());
 		FrameReceivedEventArgs frame = received.Single();
 		Assert.Equal(0x15, frame.CommandType);
-		Assert.Equal(new byte[] { 0x07 }, frame.Data);
-		Assert.Equal(new byte[] { 0x01, 0x04, 0x01, 0x15, 0x07, 0xE8 }, frame.FrameBuffer);
+		Assert.Equal(new byte[] { 0xFF }, frame.Data);
+		Assert.Equal(new byte[] { 0x01, 0x04, 0x01, 0x15, 0xFF, 0x10 }, frame.FrameBuffer);
 
-		wire.Send(0x01, 0x04, 0x01, 0x15, 0x07, 0x00);
+		wire.Send(0x01, 0x04, 0x01, 0x15, 0xFF, 0x00);
 		Assert.Equal(new byte[] { SerialAPIConstants.NAK }, wire.Written.Last());
 		Assert.Single(received);
 	}

@@ -116,21 +116,12 @@ namespace Pridevex.ZWave.SerialPortFrame
         /// <returns>True when payload was added</returns>
         public bool AddPayload(params byte[] payload)
         {
-            // An empty array or a lone 0xff stores nothing and only marks the frame empty, which
-            // makes GetPayload return an empty array; it still reports success.
+            // An empty array stores nothing and only marks the frame empty, which makes
+            // GetPayload return an empty array; it still reports success.
             if (payload.Length == 0)
             {
                 mIsEmpty = true;
                 return true;
-            }
-            else
-            {
-                if ((payload.Length == 1) && (payload[0] == 0xff))
-                {
-                    mIsEmpty = true;
-                    return true;
-                }
-
             }
           
             // A payload that would run past the buffer is refused whole, leaving both buffers
