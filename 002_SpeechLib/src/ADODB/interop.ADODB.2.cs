@@ -804,7 +804,7 @@ namespace ADODB
         }
         public void Dispose ()
         {
-            this.Finalize();
+            typeof(object).GetMethod("Finalize", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(this, null);
             // Keeps the runtime from calling the finalizer for this instance later.
             System.GC.SuppressFinalize(this);
         }

@@ -210,7 +210,7 @@ namespace MSScriptControl
         }
         public void Dispose ()
         {
-            this.Finalize();
+            typeof(object).GetMethod("Finalize", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(this, null);
             // Keeps the runtime from finalizing this instance later.
             System.GC.SuppressFinalize(this);
         }

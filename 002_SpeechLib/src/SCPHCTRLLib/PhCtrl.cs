@@ -117,7 +117,7 @@ namespace SCPHCTRLLib
     /// events, and one list of helpers; both are null until the first add and return to null after
     /// the last remove.
     /// </summary>
-    internal sealed class _ScPhCtrlEvents_EventProvider : _ScPhCtrlEvents_Event, global::System.IDisposable
+    internal sealed partial class _ScPhCtrlEvents_EventProvider : _ScPhCtrlEvents_Event, global::System.IDisposable
     {
         
         /// <summary>

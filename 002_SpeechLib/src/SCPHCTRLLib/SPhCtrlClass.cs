@@ -48,5 +48,11 @@ namespace SCPHCTRLLib
         public virtual extern void RestartRecording();
         [DispId(28), MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void ResetRecording();
+        public virtual extern event _ScPhCtrlEvents_ShortEventEventHandler ShortEvent;
+        public virtual extern event _ScPhCtrlEvents_LongEventEventHandler LongEvent;
+        public virtual extern event _ScPhCtrlEvents_PlayDoneEventHandler PlayDone;
+        public virtual extern event _ScPhCtrlEvents_RecordDoneEventHandler RecordDone;
+        public virtual extern event _ScPhCtrlEvents_WaveInGainChangedEventHandler WaveInGainChanged;
+        public virtual extern event _ScPhCtrlEvents_WaveOutVolumeChangedEventHandler WaveOutVolumeChanged;
     }
 }

@@ -51,7 +51,7 @@ namespace hsrecord2
     /// <summary>
     /// Gestion des événements COM.
     /// </summary>
-    internal sealed class __hsrecordplay_EventProvider : __hsrecordplay_Event, global::System.IDisposable
+    internal sealed partial class __hsrecordplay_EventProvider : __hsrecordplay_Event, global::System.IDisposable
     {
         
         /// <summary>

@@ -42,4 +42,6 @@ public class hsrecordplayClass : _hsrecordplay, hsrecordplay, __hsrecordplay_Eve
     [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610809351)]
     public virtual extern void Record([In][Out][MarshalAs(UnmanagedType.BStr)] ref string fname, [In][Out] ref short format, [In][Out] ref short maxtime);
+
+    public virtual extern event __hsrecordplay_ErrorDetectedEventHandler ErrorDetected;
 }
