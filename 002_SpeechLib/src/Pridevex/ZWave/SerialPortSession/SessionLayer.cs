@@ -20,6 +20,8 @@ namespace Pridevex.ZWave.SerialPortSession
 	{
 		private readonly FrameLayer mFrameLayer = new FrameLayer();
 		private readonly object mRequestGate = new object();
+		/// <summary>Held for a whole request, so that one waits for the answer of the one before it.</summary>
+		private readonly object mRequestSerial = new object();
 		private readonly BlockingCollection<ResponseReceivedEventArgs> mDispatchQueue = new BlockingCollection<ResponseReceivedEventArgs>();
 		private PendingRequest mPending;
 		private byte mSequenceNumber = 1;
@@ -105,20 +107,23 @@ namespace Pridevex.ZWave.SerialPortSession
 
 		public List<byte[]> ExecuteRequest(byte commandType, int frames, int timeoutMs, params byte[] parameters)
 		{
-			PendingRequest pending = new PendingRequest { Command = commandType, Frames = frames };
-			lock (mRequestGate)
+			lock (mRequestSerial)
 			{
-				mPending = pending;
-				mFrameLayer.Write(mFrameLayer.CreateDataFrame(FrameTypes.REQUEST, commandType, parameters));
-			}
-			pending.Complete.WaitOne(timeoutMs);
-			lock (mRequestGate)
-			{
-				if (mPending == pending)
+				PendingRequest pending = new PendingRequest { Command = commandType, Frames = frames };
+				lock (mRequestGate)
 				{
-					mPending = null;
+					mPending = pending;
+					mFrameLayer.Write(mFrameLayer.CreateDataFrame(FrameTypes.REQUEST, commandType, parameters));
 				}
-				return new List<byte[]>(pending.Received);
+				pending.Complete.WaitOne(timeoutMs);
+				lock (mRequestGate)
+				{
+					if (mPending == pending)
+					{
+						mPending = null;
+					}
+					return new List<byte[]>(pending.Received);
+				}
 			}
 		}
 

@@ -138,9 +138,10 @@ namespace Pridevex.ZWave.Events
 		public ApplicationControllerUpdateStatuses Status { get; private set; }
 	}
 
-	public class NodeStatusChangedEventArgs : EventArgs
+	/// <summary>A status a controller operation reports for a node, with the callback's payload.</summary>
+	public class NodeStatusEventArgs<TStatus> : EventArgs
 	{
-		public NodeStatusChangedEventArgs(byte[] data, byte nodeId, CommandTypes commandType, NodeStatuses status)
+		public NodeStatusEventArgs(byte[] data, byte nodeId, CommandTypes commandType, TStatus status)
 		{
 			Data = data;
 			NodeId = nodeId;
@@ -150,38 +151,32 @@ namespace Pridevex.ZWave.Events
 		public byte[] Data { get; private set; }
 		public byte NodeId { get; private set; }
 		public CommandTypes CommandType { get; private set; }
-		public NodeStatuses Status { get; private set; }
+		public TStatus Status { get; private set; }
 	}
 
-	public class FailedNodeStatusChangedEventArgs : EventArgs
+	public class NodeStatusChangedEventArgs : NodeStatusEventArgs<NodeStatuses>
+	{
+		public NodeStatusChangedEventArgs(byte[] data, byte nodeId, CommandTypes commandType, NodeStatuses status)
+			: base(data, nodeId, commandType, status)
+		{
+		}
+	}
+
+	public class FailedNodeStatusChangedEventArgs : NodeStatusEventArgs<FailedNodeStatus>
 	{
 		public FailedNodeStatusChangedEventArgs(byte[] data, byte nodeId, CommandTypes commandType, FailedNodeStatus status, bool isResponse)
+			: base(data, nodeId, commandType, status)
 		{
-			Data = data;
-			NodeId = nodeId;
-			CommandType = commandType;
-			Status = status;
 			IsResponse = isResponse;
 		}
-		public byte[] Data { get; private set; }
-		public byte NodeId { get; private set; }
-		public CommandTypes CommandType { get; private set; }
-		public FailedNodeStatus Status { get; private set; }
 		public bool IsResponse { get; private set; }
 	}
 
-	public class LearnModeStatusChangedEventArgs : EventArgs
+	public class LearnModeStatusChangedEventArgs : NodeStatusEventArgs<LearnMode>
 	{
 		public LearnModeStatusChangedEventArgs(byte[] data, byte nodeId, CommandTypes commandType, LearnMode status)
+			: base(data, nodeId, commandType, status)
 		{
-			Data = data;
-			NodeId = nodeId;
-			CommandType = commandType;
-			Status = status;
 		}
-		public byte[] Data { get; private set; }
-		public byte NodeId { get; private set; }
-		public CommandTypes CommandType { get; private set; }
-		public LearnMode Status { get; private set; }
 	}
 }
