@@ -55,4 +55,21 @@ Public Class ConvertTests
                     Assert.Equal("SwitchBinary, SwitchMultiLevel, Battery", CType(DeviceListSL("K1"), DeviceClass).ZWave_Classes_Get_Names)
                 End Sub)
     End Sub
+
+    <Fact>
+    Public Sub Select_buttons_put_the_chosen_files_in_the_boxes()
+        Dim mdb As String = CopyOfData("hs2.mdb")
+        Dim hsd As String = Path.Combine(Path.GetDirectoryName(mdb), "new.hsd")
+        RunOnUi(Sub()
+                    Dim form As Form1 = Global.FenbeRex.My.MyProject.Forms.Form1
+                    form.Show()
+                    FileToChoose = mdb
+                    form.ButInFile.PerformClick()
+                    Assert.Equal(mdb, form.TxtIn.Text)
+                    FileToChoose = hsd
+                    form.ButOutFile.PerformClick()
+                    Assert.Equal(hsd, form.TxtOut.Text)
+                    form.Close()
+                End Sub)
+    End Sub
 End Class

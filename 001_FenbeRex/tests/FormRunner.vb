@@ -4,9 +4,11 @@ Imports System.Threading
 
 ''' <summary>
 ''' Runs the program's own form code on one thread with a message loop, and answers each message box
-''' it opens as a user would, with OK.
+''' it opens as a user would, with OK, and each file dialog with FileToChoose.
 ''' </summary>
 Module FormRunner
+    Public FileToChoose As String = ""
+
     Public Sub RunOnUi(ByVal action As Action)
         Dim failure As Exception = Nothing
         Dim ui As New Thread(Sub()
@@ -15,6 +17,7 @@ Module FormRunner
                                      AddHandler answer.Tick, Sub()
                                                                  For Each box As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                                                      If box.GetType().Name.Contains("MessageBox") Then box.DialogResult = DialogResult.OK
+                                                                     If box.GetType().Name = "DialogForm" Then ChooseFile(box)
                                                                  Next
                                                              End Sub
                                      answer.Start()
@@ -28,6 +31,15 @@ Module FormRunner
         ui.Start()
         ui.Join()
         If failure IsNot Nothing Then Throw New Exception("on the form's thread", failure)
+    End Sub
+
+    ''' <summary>
+    ''' Types the file name into the dialog and confirms it with its Open or Save button.
+    ''' </summary>
+    Private Sub ChooseFile(ByVal dialog As Form)
+        Dim name As ComboBox = dialog.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso Not c.Text.Contains("(*."))
+        name.Text = FileToChoose
+        dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
     End Sub
 
     ''' <summary>
