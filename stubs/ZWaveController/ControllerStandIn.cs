@@ -133,6 +133,9 @@ namespace ZWaveController
 			return frame;
 		}
 
+		/// <summary>Bit id-1 stands for id, as the serial API's node and function bitmasks have it.</summary>
+		static void SetBit(byte[] mask, byte id) => mask[(id - 1) / 8] |= (byte)(1 << ((id - 1) % 8));
+
 		static byte At(byte[] payload, int index) => index < payload.Length ? payload[index] : (byte)0;
 
 		IEnumerable<byte[]> Answer(byte command, byte[] p)
@@ -145,12 +148,12 @@ namespace ZWaveController
 					break;
 				case 0x02: // init data: the node list as a bitmask
 					byte[] mask = new byte[29];
-					foreach (byte id in nodes.Keys) mask[(id - 1) / 8] |= (byte)(1 << ((id - 1) % 8));
+					foreach (byte id in nodes.Keys) SetBit(mask, id);
 					yield return Frame(RESPONSE, command, new byte[] { 5, 0x08, 29 }.Concat(mask).Concat(new byte[] { 3, 1 }).ToArray());
 					break;
 				case 0x07: // capabilities: the functions answered here
 					byte[] functions = new byte[32];
-					foreach (byte f in new byte[] { 0x02, 0x05, 0x07, 0x13, 0x15, 0x20, 0x41, 0x4A, 0x4B, 0x56, 0x60 }) functions[(f - 1) / 8] |= (byte)(1 << ((f - 1) % 8));
+					foreach (byte f in new byte[] { 0x02, 0x05, 0x07, 0x13, 0x15, 0x20, 0x41, 0x4A, 0x4B, 0x56, 0x60 }) SetBit(functions, f);
 					yield return Frame(RESPONSE, command, new byte[] { 1, 0, 0x00, 0x86, 0x00, 0x01, 0x00, 0x01 }.Concat(functions).ToArray());
 					break;
 				case 0x05: // controller capabilities: real primary

@@ -75,11 +75,9 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
 	/// <summary>The chip's flash as the device's pages of it.</summary>
 	public class DeviceFlash : IDeviceFlash
 	{
-		private readonly ISessionLayer mSessionLayer;
-
+		/// <summary>Erasing works on the pages held here, so the session layer is not kept.</summary>
 		public DeviceFlash(ISessionLayer sessionLayer)
 		{
-			mSessionLayer = sessionLayer;
 		}
 
 		public IDevice Device { get; set; }
