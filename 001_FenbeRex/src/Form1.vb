@@ -952,6 +952,7 @@ ByVal lpFileName As String) As Int32
         End Try
 
         ' Get data from events
+        EV_Request(Module1.EventList_Request.z_Clear_Event_List, 0) 'clear the events list
         ltmp = ""
         WriteMon(step_string, "Loading Events...")
         Dim dse As DataSet = Nothing

@@ -2,24 +2,24 @@ Imports FenbeRex
 Imports FenbeRex.Classes
 
 Public Class ConvertTests
-    Public Sub New()
-        EventListSL.Clear()
-    End Sub
-
     <Fact>
     Public Sub Convert_writes_each_event_with_its_triggers_and_actions()
         Dim mdb As String = CopyOfData("hs2.mdb")
         Dim hsd As String = Path.Combine(Path.GetDirectoryName(mdb), "home.hsd")
+        Dim converted As String = Path.Combine(Path.GetDirectoryName(mdb), "home_converted.hsd")
         RunOnUi(Sub()
                     Dim form As Form1 = Global.FenbeRex.My.MyProject.Forms.Form1
                     form.Show()
                     form.TxtIn.Text = mdb
                     form.TxtOut.Text = hsd
                     form.Convert.PerformClick()
+                    ' A second Convert in the same session, into the output of the first.
+                    form.TxtOut.Text = converted
+                    form.Convert.PerformClick()
                     form.Close()
                 End Sub)
 
-        Dim events = XDocument.Load(Path.Combine(Path.GetDirectoryName(mdb), "home_converted.hsd")).Root.Elements("event").ToList()
+        Dim events = XDocument.Load(converted).Root.Elements("event").ToList()
         Dim Describe = Function(name As String) String.Join(" ", events.Single(Function(e) e.@name = name).Elements().Select(Function(i) i.@type))
         Assert.Equal(4, events.Count)
         Assert.Equal("time speak wait", Describe("Morning"))
@@ -32,6 +32,11 @@ Public Class ConvertTests
         Assert.Equal("true", events(2).Element("trigger").@every_hour)
         ' An event whose time is empty is kept, without a time trigger.
         Assert.Equal("", Describe("Blank time"))
+
+        ' The second output holds the first's events, then each HS2 event once more with its actions.
+        Dim Summary = Function(file As String) XDocument.Load(file).Root.Elements("event").Select(Function(e) e.@name & ": " & String.Join(" ", e.Elements().Select(Function(i) i.@type))).ToList()
+        Dim once = Summary(converted)
+        Assert.Equal(once.Concat(once), Summary(Path.ChangeExtension(converted, Nothing) & "_converted.hsd"))
     End Sub
 
     <Fact>
@@ -44,7 +49,6 @@ Public Class ConvertTests
                     Assert.Contains("newer", form.TxtLog.Text)
                     Assert.False(form.LoadConfigDB(Path.ChangeExtension(mdb, ".txt")))
                     Assert.False(form.LoadConfigDB(Path.Combine(Path.GetDirectoryName(mdb), "missing.mdb")))
-                    Assert.Empty(EventListSL)
 
                     Assert.True(form.LoadConfigDB(mdb))
                     Dim poll As EventClass = EventListSL("K3")

@@ -13,7 +13,6 @@ Public Class StartTests
     ReadOnly root As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
 
     Public Sub New()
-        EventListSL.Clear()
         For Each install As String In {"hs2", "hs3"}
             Directory.CreateDirectory(Path.Combine(root, install, "config"))
         Next
