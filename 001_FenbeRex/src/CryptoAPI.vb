@@ -19,7 +19,7 @@ Module CryptoAPI
     Private Const NUMBER_ENCRYPT_PASSWORD As String = "<NUMKEY>"
 
     Private Declare Function CryptAcquireContext Lib "advapi32.dll" Alias "CryptAcquireContextA" (ByRef phProv As Integer, ByVal pszContainer As String, ByVal pszProvider As String, ByVal dwProvType As Integer, ByVal dwFlags As Integer) As Integer
-    Private Declare Function CryptGetProvParam Lib "advapi32.dll" (ByVal hProv As Integer, ByVal dwParam As Integer, ByRef pbData As String, ByRef pdwDataLen As Integer, ByVal dwFlags As Integer) As Integer
+    Private Declare Function CryptGetProvParam Lib "advapi32.dll" (ByVal hProv As Integer, ByVal dwParam As Integer, ByVal pbData() As Byte, ByRef pdwDataLen As Integer, ByVal dwFlags As Integer) As Integer
     Private Declare Function CryptCreateHash Lib "advapi32.dll" (ByVal hProv As Integer, ByVal Algid As Integer, ByVal hKey As Integer, ByVal dwFlags As Integer, ByRef phHash As Integer) As Integer
     Private Declare Function CryptHashData Lib "advapi32.dll" (ByVal hHash As Integer, ByVal pbData As String, ByVal dwDataLen As Integer, ByVal dwFlags As Integer) As Integer
     Private Declare Function CryptDeriveKey Lib "advapi32.dll" (ByVal hProv As Integer, ByVal Algid As Integer, ByVal hBaseData As Integer, ByVal dwFlags As Integer, ByRef phKey As Integer) As Integer
@@ -88,17 +88,19 @@ Module CryptoAPI
         GetCSPDetails = ""
 
         If CryptAcquireContext(hProv, KEY_CONTAINER, SERVICE_PROVIDER, PROV_RSA_FULL, CRYPT_NEWKEYSET) = 0 Then
-            HandleError("Error during CryptAcquireContext for a new key container." & Chr(13) & Chr(10) & "A container with this name probably already exists.")
-            Exit Function
+            If CryptAcquireContext(hProv, KEY_CONTAINER, SERVICE_PROVIDER, PROV_RSA_FULL, 0) = 0 Then
+                HandleError("Error during CryptAcquireContext for a new key container." & Chr(13) & Chr(10) & "A container with this name probably already exists.")
+                Exit Function
+            End If
         End If
         pdwDataLen = 1000
         Dim pbData(pdwDataLen) As Byte
-        If CryptGetProvParam(hProv, PP_NAME, pbData(0), pdwDataLen, 0) Then
+        If CryptGetProvParam(hProv, PP_NAME, pbData, pdwDataLen, 0) Then
             GetCSPDetails = "Cryptographic Service Provider name: " & ByteToStr(pbData, pdwDataLen)
         End If
         pdwDataLen = 1000
         ReDim pbData(pdwDataLen)
-        If CryptGetProvParam(hProv, PP_CONTAINER, pbData(0), pdwDataLen, 0) Then
+        If CryptGetProvParam(hProv, PP_CONTAINER, pbData, pdwDataLen, 0) Then
             GetCSPDetails &= Chr(13) & Chr(10) & "Key Container name: " & ByteToStr(pbData, pdwDataLen)
         End If
         If hProv <> 0 Then Call CryptReleaseContext(hProv, 0)
@@ -161,7 +163,7 @@ Module CryptoAPI
     Private Function ByteToStr(ByRef ByteArray() As Byte, ByVal lLength As Integer) As String
         Dim iLoop As Integer
         ByteToStr = ""
-        For iLoop = LBound(ByteArray) To LBound(ByteArray) + lLength
+        For iLoop = LBound(ByteArray) To LBound(ByteArray) + lLength - 1
             ByteToStr = ByteToStr & Chr(ByteArray(iLoop))
         Next iLoop
     End Function
@@ -312,53 +314,57 @@ Public Class HSCompWebTable
     End Function
 
     Private Shared Function Decrypt_RealX(ByVal cipherText As String, ByVal passPhrase As String, ByVal saltValue As String, ByVal hashAlgorithm As String, ByVal passwordIterations As Integer, ByVal initVector As String, ByVal keySize As Integer) As String
-        If passPhrase = CRYPTO_PW Then passPhrase = _UI_Sync_Table
-        If cipherText.ToUpper.StartsWith("HSENC2") Then
-            cipherText = cipherText.Substring(6)
-        End If
-        'Cleanup for incorrect iv size, should never happen, but in case
-        If initVector.Length <> 16 Then
-            If initVector.Length < 16 Then initVector = initVector.PadRight(16, "@")
-            If initVector.Length > 16 Then initVector = initVector.Substring(0, 16)
-        End If
+        Try
+            If passPhrase = CRYPTO_PW Then passPhrase = _UI_Sync_Table
+            If cipherText.ToUpper.StartsWith("HSENC2") Then
+                cipherText = cipherText.Substring(6)
+            End If
+            'Cleanup for incorrect iv size, should never happen, but in case
+            If initVector.Length <> 16 Then
+                If initVector.Length < 16 Then initVector = initVector.PadRight(16, "@")
+                If initVector.Length > 16 Then initVector = initVector.Substring(0, 16)
+            End If
 
-        Dim InitialVectorBytes As Byte()
-        InitialVectorBytes = System.Text.Encoding.ASCII.GetBytes(initVector)
+            Dim InitialVectorBytes As Byte()
+            InitialVectorBytes = System.Text.Encoding.ASCII.GetBytes(initVector)
 
-        Dim SaltValueBytes As Byte()
-        SaltValueBytes = System.Text.Encoding.ASCII.GetBytes(saltValue)
+            Dim SaltValueBytes As Byte()
+            SaltValueBytes = System.Text.Encoding.ASCII.GetBytes(saltValue)
 
-        Dim CipherTextBytes As Byte()
-        CipherTextBytes = System.Convert.FromBase64String(cipherText)
+            Dim CipherTextBytes As Byte()
+            CipherTextBytes = System.Convert.FromBase64String(cipherText)
 
-        Dim Password As New System.Security.Cryptography.PasswordDeriveBytes(passPhrase, SaltValueBytes, hashAlgorithm, passwordIterations)
+            Dim Password As New System.Security.Cryptography.PasswordDeriveBytes(passPhrase, SaltValueBytes, hashAlgorithm, passwordIterations)
 
-        Dim KeyBytes As Byte()
-        KeyBytes = Password.GetBytes(CInt(keySize / 8))
+            Dim KeyBytes As Byte()
+            KeyBytes = Password.GetBytes(CInt(keySize / 8))
 
-        Dim SymmetricKey As New System.Security.Cryptography.RijndaelManaged
-        SymmetricKey.Mode = System.Security.Cryptography.CipherMode.CBC
+            Dim SymmetricKey As New System.Security.Cryptography.RijndaelManaged
+            SymmetricKey.Mode = System.Security.Cryptography.CipherMode.CBC
 
-        Dim Decryptor As System.Security.Cryptography.ICryptoTransform
-        Decryptor = SymmetricKey.CreateDecryptor(KeyBytes, InitialVectorBytes)
+            Dim Decryptor As System.Security.Cryptography.ICryptoTransform
+            Decryptor = SymmetricKey.CreateDecryptor(KeyBytes, InitialVectorBytes)
 
-        Dim MemoryStream As New System.IO.MemoryStream(CipherTextBytes)
-        Dim CryptoStream As New System.Security.Cryptography.CryptoStream( _
-                MemoryStream, Decryptor, System.Security.Cryptography.CryptoStreamMode.Read)
+            Dim MemoryStream As New System.IO.MemoryStream(CipherTextBytes)
+            Dim CryptoStream As New System.Security.Cryptography.CryptoStream( _
+                    MemoryStream, Decryptor, System.Security.Cryptography.CryptoStreamMode.Read)
 
-        Dim PlainTextBytes As Byte()
-        ReDim PlainTextBytes(CipherTextBytes.Length)
+            Dim PlainTextBytes As Byte()
+            ReDim PlainTextBytes(CipherTextBytes.Length)
 
-        Dim DecryptedByteCount As Integer
-        DecryptedByteCount = CryptoStream.Read(PlainTextBytes, 0, PlainTextBytes.Length)
+            Dim DecryptedByteCount As Integer
+            DecryptedByteCount = CryptoStream.Read(PlainTextBytes, 0, PlainTextBytes.Length)
 
-        MemoryStream.Close()
-        CryptoStream.Close()
+            MemoryStream.Close()
+            CryptoStream.Close()
 
-        Dim PlainText As String
-        PlainText = System.Text.Encoding.UTF8.GetString(PlainTextBytes, 0, DecryptedByteCount)
+            Dim PlainText As String
+            PlainText = System.Text.Encoding.UTF8.GetString(PlainTextBytes, 0, DecryptedByteCount)
 
-        Decrypt_RealX = PlainText
-
+            Decrypt_RealX = PlainText
+        Catch ex As Exception
+            WriteMon("Error", "In Decrypt_RealX:" & ex.Message)
+            Decrypt_RealX = ""
+        End Try
     End Function
 End Class

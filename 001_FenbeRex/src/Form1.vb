@@ -72,7 +72,8 @@ ByVal lpFileName As String) As Int32
 
     ''' <summary>
     ''' Converts the selected input database into the output file and reports the saved name when
-    ''' done. Returns False only when the user cancels a dialog.
+    ''' done. Returns False when the user cancels a dialog, the input does not load or the output is
+    ''' not saved.
     ''' </summary>
     Private Function CreateHS3DB(fname As String) As Boolean
 
@@ -104,7 +105,11 @@ ByVal lpFileName As String) As Int32
 
         End If
 
-        LoadConfigDB(TxtIn.Text)
+        If Not LoadConfigDB(TxtIn.Text) Then
+            Cursor = Cursors.Default
+            MsgBox("The input database could not be loaded, nothing was converted: " & TxtIn.Text, MsgBoxStyle.Critical, "Conversion failed")
+            Return False
+        End If
         WriteMon("", "HS2 database contains " & EventListSL.Count.ToString & " Events.")
         WriteMon("", "HS2 database contains " & DeviceListSL.Count.ToString & " Devices, devices are NOT imported.")
 
@@ -297,17 +302,22 @@ ByVal lpFileName As String) As Int32
             Next
         Next
         Dim oname As String = ""
+        Dim rsave As Boolean = False
         Try
             ' Worked example: C:\data\home.hsd has the base name "home" and is saved as
-            ' C:\data\home_converted.hsd.
+            ' C:\data\home_converted.hsd. Only the file name changes, not the folders.
             Dim obase As String = System.IO.Path.GetFileNameWithoutExtension(TxtOut.Text)
             oname = obase & "_converted"
-            oname = TxtOut.Text.Replace(obase, oname)
-            Dim rsave As Boolean = Scheduler.hsapplication.import.SaveDB(oname)
+            oname = Path.Combine(Path.GetDirectoryName(TxtOut.Text), oname & Path.GetExtension(TxtOut.Text))
+            rsave = Scheduler.hsapplication.import.SaveDB(oname)
         Catch ex As Exception
-
+            WriteMon("Error", "Saving " & oname & " failed: " & ex.Message)
         End Try
         Cursor = Cursors.Default
+        If Not rsave Then
+            MsgBox("The output file could not be saved: " & oname, MsgBoxStyle.Critical, "Conversion failed")
+            Return False
+        End If
         MsgBox("Conversion complete, output file is: " & oname)
         Return True
     End Function
@@ -409,7 +419,7 @@ ByVal lpFileName As String) As Int32
         End If
 
         ' Only version 46 gets past these two checks. Lower versions get a message box and go to
-        ' cleanup with retc False. Higher versions are logged and return False.
+        ' cleanup with retc False. Higher versions are logged and go to cleanup as well.
         If DBVersion_from_DB < 46 Then
             MsgBox("Your database is an older version, please update your HS2 installation to the latest then re-run this tool.", MsgBoxStyle.Critical, "Database version mismatch")
             GoTo cleanup
@@ -419,7 +429,7 @@ ByVal lpFileName As String) As Int32
             WriteMon("Error", "You cannot use a newer version of the BravoBex database with this version of this software.")
             WriteMon("Error", "Your BravoBex database is newer than what this version of BravoBex expected.")
             WriteMon("Error", "Your BravoBex database is version " & DBVersion_from_DB.ToString & " and this version of this program expected " & (46).ToString)
-            Return (False)
+            GoTo cleanup
         End If
 
         ' Past the version gate DBVersion_from_DB is 46, so every "> N" check below is true and
@@ -427,7 +437,7 @@ ByVal lpFileName As String) As Int32
         Dim ds As DataSet = HSDB.GetDevicesBy("location")
         If (ds Is Nothing) Then
             WriteMon("Error", "Configuration database could not be opened: " & db_filename)
-            Return (False)
+            GoTo cleanup
         End If
 
         If (ds.Tables.Item("devices").Rows.Count = 0) Then
@@ -1747,7 +1757,7 @@ skip_actions:
                             ci.time = Trim(drc("time"))
                             If ci.condition < 8 Then
                                 Dim tstr As String
-                                tstr = ""
+                                tstr = ci.time
                                 tstr = Replace(UCase(tstr), "PM", "")
                                 tstr = Replace(UCase(tstr), "AM", "")
                                 If InStr(tstr, ":") <> 0 Then
@@ -1859,8 +1869,10 @@ el_eof:     'end of event load
         dse = Nothing
         dr = Nothing
 
-' Every failure path reaches here with retc False. Only the path through el_eof returns True.
+' Every other failure path reaches here with retc False, and the connection is closed. Only the
+' path through el_eof returns True.
 cleanup:
+        HSDB.CDConnection()
         Return retc
     End Function
 

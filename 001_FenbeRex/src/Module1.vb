@@ -336,12 +336,11 @@ trynext:
 
                     ' Unlike events, a device whose supplied ref is already in use is refused
                     ' rather than renumbered.
-                    If DeviceListSL.ContainsKey("K" + Param.Ref.ToString) Then
-                        WriteMon("Error", "Device could not be added - duplicate device reference ID: " + Param.Ref.ToString)
-                        Return False
-                    End If
-
                     SyncLock DeviceListSL.SyncRoot
+                        If DeviceListSL.ContainsKey("K" + Param.Ref.ToString) Then
+                            WriteMon("Error", "Device could not be added - duplicate device reference ID: " + Param.Ref.ToString)
+                            Return False
+                        End If
                         DeviceListSL.Add("K" + (Param.ref).ToString, Param)
                     End SyncLock
                     Return True
@@ -421,11 +420,9 @@ trynext:
 
                                     If Locy Is Nothing = False Then
                                         If Locy.AssociatedDevices <> "" Then
-                                            ' Removal works on the text of the list. Example:
-                                            ' "12,34,56" with 34 removed becomes "12,,56", and the
-                                            ' next line collapses that to "12,56".
-                                            Locy.AssociatedDevices = Replace(Locy.AssociatedDevices, devx.ToString, "")
-                                            Locy.AssociatedDevices = Replace(Locy.AssociatedDevices, ",,", ",").Trim
+                                            ' Only the list entry equal to the deleted ref goes.
+                                            ' Example: "3,34,56" with 34 removed becomes "3,56".
+                                            Locy.AssociatedDevices = Join(Array.FindAll(Split(Locy.AssociatedDevices, ","), Function(s) s.Trim <> devx.ToString), ",")
                                         End If
                                     End If
 

@@ -947,7 +947,7 @@ Public Module ZW_Constants
                     ' With exactly two bytes the pair is used as given. Any longer array is read
                     ' from offset 2, and whatever follows byte 3 is ignored.
                     If value.Length = 2 Then
-                        _frame2 = value
+                        Array.Copy(value, 0, _frame2, 0, 2)
                     Else
                         ' METER REPORT Command frames
                         ' Frame:   Frame 1      Frame 2 (If more than 4 indicators are supported)

@@ -5,8 +5,9 @@ Public Class ConvertTests
     <Fact>
     Public Sub Convert_writes_each_event_with_its_triggers_and_actions()
         Dim mdb As String = CopyOfData("hs2.mdb")
-        Dim hsd As String = Path.Combine(Path.GetDirectoryName(mdb), "home.hsd")
-        Dim converted As String = Path.Combine(Path.GetDirectoryName(mdb), "home_converted.hsd")
+        ' The folder's name holds the file's base name; only the file is renamed.
+        Dim hsd As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetDirectoryName(mdb), "home")).FullName, "home.hsd")
+        Dim converted As String = Path.Combine(Path.GetDirectoryName(hsd), "home_converted.hsd")
         RunOnUi(Sub()
                     Dim form As Form1 = Global.FenbeRex.My.MyProject.Forms.Form1
                     form.Show()
@@ -40,6 +41,30 @@ Public Class ConvertTests
     End Sub
 
     <Fact>
+    Public Sub Convert_saves_nothing_from_an_input_it_cannot_load_and_reports_a_failed_save()
+        Dim newer As String = CopyOfData("hs2_v47.mdb")
+        Dim hsd As String = Path.Combine(Path.GetDirectoryName(newer), "home.hsd")
+        Dim unwritable As String = Path.Combine(Path.GetDirectoryName(newer), "missing", "home.hsd")
+        Answered.Clear()
+        RunOnUi(Sub()
+                    Dim form As Form1 = Global.FenbeRex.My.MyProject.Forms.Form1
+                    form.Show()
+                    form.TxtIn.Text = newer
+                    form.TxtOut.Text = hsd
+                    form.Convert.PerformClick()
+                    Assert.False(File.Exists(Path.ChangeExtension(hsd, Nothing) & "_converted.hsd"))
+                    Assert.Equal("Conversion failed", Answered.Last())
+
+                    form.TxtIn.Text = CopyOfData("hs2.mdb")
+                    form.TxtOut.Text = unwritable
+                    Answered.Clear()
+                    form.Convert.PerformClick()
+                    Assert.Equal("Conversion failed", Answered.Last())
+                    form.Close()
+                End Sub)
+    End Sub
+
+    <Fact>
     Public Sub LoadConfigDB_refuses_what_it_cannot_read_and_loads_devices_and_run_event_references()
         Dim mdb As String = CopyOfData("hs2.mdb")
         Dim newer As String = CopyOfData("hs2_v47.mdb")
@@ -47,6 +72,8 @@ Public Class ConvertTests
                     Dim form As Form1 = Global.FenbeRex.My.MyProject.Forms.Form1
                     Assert.False(form.LoadConfigDB(newer))
                     Assert.Contains("newer", form.TxtLog.Text)
+                    ' The refused database is closed again.
+                    Assert.DoesNotContain(newer, OpenFiles())
                     Assert.False(form.LoadConfigDB(Path.ChangeExtension(mdb, ".txt")))
                     Assert.False(form.LoadConfigDB(Path.Combine(Path.GetDirectoryName(mdb), "missing.mdb")))
 
@@ -58,6 +85,19 @@ Public Class ConvertTests
                     ' The device's command-class text reads back through the library's Types.
                     Assert.Equal("SwitchBinary, SwitchMultiLevel, Battery", CType(DeviceListSL("K1"), DeviceClass).ZWave_Classes_Get_Names)
                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Deleting_a_child_device_takes_only_its_own_reference_out_of_its_siblings()
+        DV_Request(Module1.DeviceList_Request.z_Clear_Device_List, 0)
+        For Each child In {New With {.ref = 3, .others = "13,30"}, New With {.ref = 13, .others = "3,30"}, New With {.ref = 30, .others = "3,13"}}
+            Dim dev As New DeviceClass With {.ref = child.ref, .misc = 262144}
+            dev.AssociatedDevices = child.others
+            Assert.True(DV_Request(Module1.DeviceList_Request.Add_Device, dev))
+        Next
+        Assert.True(DV_Request(Module1.DeviceList_Request.Delete_Device, 3))
+        Assert.Equal("30", CType(DeviceListSL("K13"), DeviceClass).AssociatedDevices)
+        Assert.Equal("13", CType(DeviceListSL("K30"), DeviceClass).AssociatedDevices)
     End Sub
 
     <Fact>

@@ -4,10 +4,12 @@ Imports System.Threading
 
 ''' <summary>
 ''' Runs the program's own form code on one thread with a message loop, and answers each message box
-''' it opens as a user would, with OK, and each file dialog with FileToChoose.
+''' it opens as a user would, with OK, and each file dialog with FileToChoose. The titles of the
+''' message boxes answered are kept in Answered.
 ''' </summary>
 Module FormRunner
     Public FileToChoose As String = ""
+    Public ReadOnly Answered As New List(Of String)
 
     Public Sub RunOnUi(ByVal action As Action)
         Dim failure As Exception = Nothing
@@ -16,7 +18,7 @@ Module FormRunner
                                      Dim answer As New System.Windows.Forms.Timer With {.Interval = 100}
                                      AddHandler answer.Tick, Sub()
                                                                  For Each box As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                                                     If box.GetType().Name.Contains("MessageBox") Then box.DialogResult = DialogResult.OK
+                                                                     If box.GetType().Name.Contains("MessageBox") Then Answered.Add(box.Text) : box.DialogResult = DialogResult.OK
                                                                      If box.GetType().Name = "DialogForm" Then ChooseFile(box)
                                                                  Next
                                                              End Sub
@@ -41,6 +43,14 @@ Module FormRunner
         name.Text = FileToChoose
         dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
     End Sub
+
+    ''' <summary>
+    ''' The listing of the files this process holds open.
+    ''' </summary>
+    Public Function OpenFiles() As String
+        Dim ls As New Diagnostics.ProcessStartInfo("ls", "-l /proc/" & Diagnostics.Process.GetCurrentProcess().Id & "/fd") With {.RedirectStandardOutput = True, .UseShellExecute = False}
+        Return Diagnostics.Process.Start(ls).StandardOutput.ReadToEnd()
+    End Function
 
     ''' <summary>
     ''' A fresh folder holding a copy of a test database.

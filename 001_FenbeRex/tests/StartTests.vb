@@ -53,6 +53,7 @@ Public Class StartTests
                     Assert.True(form.Visible)
                     Assert.Equal("", form.TxtIn.Text)
                     Assert.Equal("", form.TxtOut.Text)
+                    form.TxtIn.Text = CopyOfData("hs2.mdb")
                     form.TxtOut.Text = ConfigFile("hs3", "home.hsd")
                     form.Convert.PerformClick()
                     form.Close()
