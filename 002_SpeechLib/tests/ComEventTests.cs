@@ -107,6 +107,9 @@ public class ComEventTests
 		RaiseAndExpect("LongEvent", new object[] { 7, 3, "555" }, "first 7 555", "second");
 		phone.LongEvent -= first;
 		RaiseAndExpect("LongEvent", new object[] { 7, 3, "555" }, "second");
+		// Disposing the provider disconnects the handlers still added.
+		((IDisposable)phone).Dispose();
+		RaiseAndExpect("LongEvent", new object[] { 7, 3, "555" });
 	}
 
 	[Fact]

@@ -94,6 +94,8 @@ public class ControllerTests : IDisposable
 		Assert.Equal("Value", report.Parameters.Single().Name);
 		Assert.Equal(new byte[] { 0xFF }, report.Parameters.Single().Value);
 
+		// a command class that the library does not list goes out all the same
+		Assert.Equal(TransmitStatuses.CompleteOk, controller.SendData(2, new byte[] { 0xF1, 0x01 }, TransmitOptions.Acknowledge));
 		// a node that is not in the network
 		Assert.Equal(TransmitStatuses.NoAck, controller.SendData(9, new byte[] { 0x20, 0x01, 0xFF }, TransmitOptions.Acknowledge));
 	}

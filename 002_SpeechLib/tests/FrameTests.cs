@@ -55,4 +55,44 @@ public class FrameTests
 		Assert.Equal(4, wire.Written.Count);
 		Assert.All(wire.Written, w => Assert.Equal(new byte[] { 0x01, 0x03, 0x00, 0x15, 0xE9 }, w));
 	}
+
+	/// <summary>A wire whose port is gone: every write throws.</summary>
+	class UnpluggedWire : ITransportLayer
+	{
+		public event DataReceivedEventHandler DataReceived;
+
+		public void Open(string portName)
+		{
+		}
+
+		public void Close()
+		{
+		}
+
+		public int Write(byte[] data)
+		{
+			throw new System.IO.IOException("The port was removed.");
+		}
+
+		public void Send(params byte[] data)
+		{
+			DataReceived?.Invoke(new DataReceivedEventArgs(data));
+		}
+	}
+
+	[Fact]
+	public void A_resend_that_the_port_refuses_is_reported_not_thrown()
+	{
+		UnpluggedWire unplugged = new UnpluggedWire();
+		FrameLayer layer = new FrameLayer();
+		layer.Init(unplugged, new BindingList<LogPacket>());
+		layer.Open("wire");
+		List<ExceptionReceivedEventArgs> reported = new List<ExceptionReceivedEventArgs>();
+		layer.ExceptionReceived += args => reported.Add(args);
+		layer.Write(layer.CreateDataFrame(FrameTypes.REQUEST, 0x15));
+		unplugged.Send(SerialAPIConstants.NAK);
+		Assert.Equal(2, reported.Count);
+		Assert.All(reported, r => Assert.IsType<System.IO.IOException>(r.Exception));
+		layer.Close();
+	}
 }

@@ -519,8 +519,21 @@ namespace SCPHCTRLLib
         /// </summary>
         public void Dispose()
         {
-            // Only suppresses finalization; helpers that are still advised stay connected, since
-            // disconnecting happens only through the remove methods.
+            // Every helper still advised is unadvised and the connection point released.
+            try
+            {
+                if (this.m_ConnectionPoint != null)
+                {
+                    foreach (_ScPhCtrlEvents_SinkHelper sinkHelper in this.m_aEventSinkHelpers)
+                    {
+                        this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
+                    }
+                    global::System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                }
+            }
+            catch (global::System.Exception)
+            {
+            }
             global::System.GC.SuppressFinalize(this);
         }        
     }

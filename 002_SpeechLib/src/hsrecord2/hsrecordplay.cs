@@ -153,6 +153,20 @@ namespace hsrecord2
         /// </summary>
         public void Dispose()
         {
+            try
+            {
+                if (this.m_ConnectionPoint != null)
+                {
+                    foreach (__hsrecordplay_SinkHelper sinkHelper in this.m_aEventSinkHelpers)
+                    {
+                        this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
+                    }
+                    global::System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                }
+            }
+            catch (global::System.Exception)
+            {
+            }
             global::System.GC.SuppressFinalize(this);
         }        
     }

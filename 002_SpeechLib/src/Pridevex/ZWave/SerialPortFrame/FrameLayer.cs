@@ -54,8 +54,8 @@ namespace Pridevex.ZWave.SerialPortFrame
         /// </summary>
         public event FrameReceivedEventHandler AcknowledgeReceived = null;
         /// <summary>
-        /// Raised only by Write(byte[]) when the transport throws; handshake bytes and
-        /// retransmissions write to the transport directly and do not report here.
+        /// Raised by Write(byte[]), which retransmissions also go through, when the transport
+        /// throws; handshake bytes write to the transport directly and do not report here.
         /// </summary>
         public event ExceptionReceivedEventHandler ExceptionReceived = null;
 
@@ -404,7 +404,7 @@ namespace Pridevex.ZWave.SerialPortFrame
 
                             AddLogPacket(frame.frame, true, "retransmition");
 
-                            mTransportLayer.Write(frame.frame.GetFrameBuffer());
+                            this.Write(frame.frame.GetFrameBuffer());
 
                             // With isretry false the frame is resent without counting a retry;
                             // every caller shown passes true.

@@ -313,6 +313,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
         {
             LogTopSession();
             waitForEvent = true;
+            removedNode = null;
             ResetSignalResponseReceived();
             if (IsSupportedSerialApiCommand(REMOVE_NODE_FROM_NETWORK, true))
             {
@@ -640,14 +641,14 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
                 List<byte[]> res = SessionLayer.ExecuteRequest(REQUEST_NEIGHBOR_UPDATE_MR, 3, 162400, request);
                 if ((res.Count == 3) && (res[2] != null) && (res[2].Length > 1))
                 {
-                    if (res[2][0] == (byte)RequestNeighborUpdateStatuses.Done)
+                    if (res[2][1] == (byte)RequestNeighborUpdateStatuses.Done)
                     {
                         byte[] frame = res[2];
                         for (int j = 0; j < neighbors.Length; j++)
                         {
-                            if (j < frame.Length - 1)
+                            if (j < frame.Length - 2)
                             {
-                                neighbors[j] = frame[j + 1];
+                                neighbors[j] = frame[j + 2];
                             }
                         }
                     }
@@ -778,9 +779,13 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
             switch (commandType)
             {
                 case ADD_NODE_TO_NETWORK:
-                case CONTROLLER_CHANGE:
-                case SET_LEARN_MODE:
                     SessionLayer.ExecuteNonRequest(ADD_NODE_TO_NETWORK, new byte[] { Convert.ToByte(Mode.StopAddNode) });
+                    break;
+                case CONTROLLER_CHANGE:
+                    SessionLayer.ExecuteNonRequest(CONTROLLER_CHANGE, new byte[] { Convert.ToByte(ControllerChangeMode.Stop) });
+                    break;
+                case SET_LEARN_MODE:
+                    SessionLayer.ExecuteNonRequest(SET_LEARN_MODE, new byte[] { Convert.ToByte(LearnMode.Disable) });
                     break;
                 case REMOVE_NODE_FROM_NETWORK:
                     SessionLayer.ExecuteNonRequest(REMOVE_NODE_FROM_NETWORK, new byte[] { Convert.ToByte(Mode.StopRemoveNode) });

@@ -1177,24 +1177,27 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
 		{
 			LogTopSession();
 
+			bool result = false;
 			if (enable)
 			{
 				byte[] response = mSessionLayer.ExecuteRequest((byte)Pridevex.ZWave.Enums.CommandTypes.BeginProgramming, new byte[]{mSessionLayer.SequenceNumber});
-				if (response.Length > 0)
+				if (response != null && response.Length > 0)
 				{
 					mSyncCount = response[0];
+					result = true;
 				}
 			}
 			else
 			{
 				byte[] response = mSessionLayer.ExecuteRequest((byte)Pridevex.ZWave.Enums.CommandTypes.EndProgramming, new byte[]{mSessionLayer.SequenceNumber});
-				if (response.Length > 0)
+				if (response != null && response.Length > 0)
 				{
 					mSyncCount = response[0];
+					result = true;
 				}
 			}
 
-			return true;
+			return result;
 		}
 
 		/// <summary>
@@ -1727,7 +1730,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
 			TransmitStatuses status = TransmitStatuses.TransmitOptionNotAck;
 			if (this.IsSupportedSerialApiCommand((byte)CommandTypes.RFPowerLevelSet, true))
 			{
-				List<byte[]> result = this.mSessionLayer.ExecuteRequest((byte)CommandTypes.RFPowerLevelSet, 2, (int)this.SessionLayer.RequestTimeout.TotalMilliseconds, new byte[] {(byte)powerLevel, mSessionLayer.SequenceNumber});
+				List<byte[]> result = this.mSessionLayer.ExecuteRequest((byte)CommandTypes.RFPowerLevelSet, 2, (int)this.SessionLayer.RequestTimeout.TotalMilliseconds, new byte[] {nodeId, (byte)powerLevel, mSessionLayer.SequenceNumber});
 				if (result.Count == 2 && result[1] != null && result[1].Length > 1)
 				{
 					status = (TransmitStatuses)result[1][1];
@@ -1786,7 +1789,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
 			RediscoveryNeededReturnValues status;
 			if (this.IsSupportedSerialApiCommand((byte) CommandTypes.RediscoveryNeeded, true))
 			{
-				List<byte[]> data = this.SessionLayer.ExecuteRequest((byte) CommandTypes.RediscoveryNeeded, 3, 60 * 1000, new byte [] {this.SessionLayer.SequenceNumber});
+				List<byte[]> data = this.SessionLayer.ExecuteRequest((byte) CommandTypes.RediscoveryNeeded, 3, 60 * 1000, new byte [] {nodeId, this.SessionLayer.SequenceNumber});
 
 				if (data.Count > 1 && data[1] != null && data[1].Length > 0)
 				{
