@@ -1869,8 +1869,8 @@ el_eof:     'end of event load
         dse = Nothing
         dr = Nothing
 
-' Every other failure path reaches here with retc False, and the connection is closed. Only the
-' path through el_eof returns True.
+' Every failure path but the unreadable version above reaches here with retc False, and the
+' connection is closed. Only the path through el_eof returns True.
 cleanup:
         HSDB.CDConnection()
         Return retc
