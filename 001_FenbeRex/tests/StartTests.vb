@@ -2,7 +2,7 @@ Imports FenbeRex
 Imports Microsoft.Win32
 
 ''' <summary>
-''' The start job: HS2's and HS3's install folders come from the registry, their settings from
+''' On start, HS2's and HS3's install folders come from the registry, their settings from
 ''' config\settings.ini in each.
 ''' </summary>
 Public Class StartTests
