@@ -193,8 +193,8 @@ ByVal lpFileName As String) As Int32
                 Case trigger_type_values.TYPE_RECURRING
                     Try
                         ' Each flag is a single bit of misc2 or misc. Other bits are ignored.
-                        Dim mevery As Boolean = ((ev.misc2 And &H20) <> 0)
-                        Dim mfirstrun As Boolean = ((ev.misc And &H400) <> 0)
+                        Dim mevery As Boolean = ((ev.misc2 And MISC2_REC_REF_HOUR_ONCE) <> 0)
+                        Dim mfirstrun As Boolean = ((ev.misc And MISC_REC_REF_HOUR) <> 0)
                         ' TimeSpan takes days, hours, minutes, seconds. Minutes over 59 carry into
                         ' hours, so rec_mins 90 with rec_secs 0 gives 1:30:00.
                         Scheduler.hsapplication.import.AddTriggerRecurring(ev2, mevery, mfirstrun, New TimeSpan(0, 0, ev.rec_mins, ev.rec_secs))
@@ -420,15 +420,15 @@ ByVal lpFileName As String) As Int32
 
         ' Only version 46 gets past these two checks. Lower versions get a message box and go to
         ' cleanup with retc False. Higher versions are logged and go to cleanup as well.
-        If DBVersion_from_DB < 46 Then
+        If DBVersion_from_DB < DBVersion Then
             MsgBox("Your database is an older version, please update your HS2 installation to the latest then re-run this tool.", MsgBoxStyle.Critical, "Database version mismatch")
             GoTo cleanup
         End If
 
-        If DBVersion_from_DB > 46 Then
+        If DBVersion_from_DB > DBVersion Then
             WriteMon("Error", "You cannot use a newer version of the BravoBex database with this version of this software.")
             WriteMon("Error", "Your BravoBex database is newer than what this version of BravoBex expected.")
-            WriteMon("Error", "Your BravoBex database is version " & DBVersion_from_DB.ToString & " and this version of this program expected " & (46).ToString)
+            WriteMon("Error", "Your BravoBex database is version " & DBVersion_from_DB.ToString & " and this version of this program expected " & DBVersion.ToString)
             GoTo cleanup
         End If
 

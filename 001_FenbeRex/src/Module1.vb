@@ -371,10 +371,10 @@ trynext:
                     If Not Locx Is Nothing Then
                         Dim IsContainer As Boolean = True
                         Dim AssDev As String
-                        ' A device with bit 262144 (2^18) set in misc is treated as a child. Any
+                        ' A device with the ZWAVE_CHILD bit set in misc is treated as a child. Any
                         ' other device is a container, and the devices it lists in
                         ' AssociatedDevices are deleted with it.
-                        If (Locx.misc And 262144) <> 0 Then IsContainer = False
+                        If (Locx.misc And dvMISC.ZWAVE_CHILD) <> 0 Then IsContainer = False
                         AssDev = Locx.AssociatedDevices
                         Dim devx As Integer = Locx.ref
                         Dim hcx As String = ""
