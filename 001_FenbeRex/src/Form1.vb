@@ -45,12 +45,12 @@ ByVal lpFileName As String) As Int32
             ' A buffer of 500 characters. Longer values are truncated. The same builder is reused
             ' for the Z-Wave key, and each call overwrites it.
             Dim val As StringBuilder = New StringBuilder(500)
-            Dim rc = GetPrivateProfileString("settings", "configfile", "", val, val.Capacity, registry_path & "\config\settings.ini")
+            GetPrivateProfileString("settings", "configfile", "", val, val.Capacity, registry_path & "\config\settings.ini")
 
             TxtIn.Text = val.ToString
 
             'zwave
-            rc = GetPrivateProfileString("Z-Wave", "Key", "", val, val.Capacity, registry_path & "\config\settings.ini")
+            GetPrivateProfileString("Z-Wave", "Key", "", val, val.Capacity, registry_path & "\config\settings.ini")
             zwave_key = val.ToString
         End If
 
@@ -60,7 +60,7 @@ ByVal lpFileName As String) As Int32
         If Not registry_path Is Nothing Then
             hs3_settings_file_path = registry_path & "\config\settings.ini"
             Dim val As StringBuilder = New StringBuilder(500)
-            Dim rc = GetPrivateProfileString("settings", "gConfigFilename", "", val, val.Capacity, hs3_settings_file_path)
+            GetPrivateProfileString("settings", "gConfigFilename", "", val, val.Capacity, hs3_settings_file_path)
             TxtOut.Text = val.ToString
         End If
 
@@ -101,7 +101,7 @@ ByVal lpFileName As String) As Int32
         ' database is loaded, so it is written even if the event import fails. An empty key writes
         ' nothing.
         If Not zwave_key = "" Then
-            Dim rc As Int32 = WritePrivateProfileString("Z-Wave", "Key", zwave_key, hs3_settings_file_path.Replace("settings.ini", "Z-Wave.ini"))
+            WritePrivateProfileString("Z-Wave", "Key", zwave_key, hs3_settings_file_path.Replace("settings.ini", "Z-Wave.ini"))
 
         End If
 
@@ -1274,7 +1274,6 @@ ByVal lpFileName As String) As Int32
 
                 '-------------------------------------------------
                 'Add event actions
-                actds = Nothing
                 actds = dse.Tables.Item("EventActions")
                 If actds Is Nothing Then GoTo skip_actions
 
@@ -1320,7 +1319,6 @@ ByVal lpFileName As String) As Int32
                                     Dim u As Integer = UBound(parts)
                                     Dim tdev As DeviceClass = Nothing
                                     If u = 0 Then 'normal 1 device on the action, based on the name, look up the refer
-                                        tdev = Nothing
                                         tdev = GetDeviceRef(tmps) 'find the device based on the name of the device
                                         If tdev Is Nothing Then
                                             GoTo device_ref_skip 'device not found based on name, don't convert the name to the ref
@@ -1328,7 +1326,6 @@ ByVal lpFileName As String) As Int32
                                         action.device_refs = tdev.ref.ToString
                                     Else 'more than 1 device on this event. since this is before installation, lets re-load all devices
                                         For i As Short = 0 To u
-                                            tdev = Nothing
                                             tdev = GetDeviceRef(parts(i).Trim)
                                             If tdev Is Nothing Then
                                                 Continue For
@@ -1710,7 +1707,6 @@ device_ref_skip:
 skip_actions:
                 'Add Conditions
                 Dim drc As DataRow
-                condds = Nothing
                 condds = dse.Tables.Item("EventConditions")
 
                 If condds Is Nothing Then
@@ -1934,8 +1930,7 @@ cleanup:
     Public Function CheckEvRefUnused(ByRef ref As Integer) As Boolean
         'we are testing this ref and seeing if it is able to be re-used.
         'if the reference is not in use, then we can set it, otherwise we will return an error
-        Dim ev As New EventClass
-        ev = Nothing
+        Dim ev As EventClass = Nothing
         If (EventListSL.Count > 0) Then
             ev = CType(EventListSL.Item("K" & ref.ToString), EventClass)
         End If
@@ -2072,8 +2067,6 @@ cleanup:
     End Sub
     Public Function IsBravoBexRunning() As Boolean
         'return whether or not the program bravobex.exe is running on this computer
-        Dim tim As TimeSpan
-
         Dim pa() As Process
         pa = Process.GetProcesses()
 
@@ -2098,8 +2091,6 @@ cleanup:
     End Function
     Public Function IsHS3Running() As Boolean
         'return whether or not the program hs3.exe is running on this computer
-        Dim tim As TimeSpan
-
         Dim pa() As Process
         pa = Process.GetProcesses()
 

@@ -159,8 +159,7 @@ trynext:
             Select Case RQType
 
                 Case EventList_Request.Get_Enumerator
-                    Dim e As New clsEventEnumeration
-                    Return e
+                    Return New clsEventEnumeration
 
                 Case EventList_Request.Get_Event_By_GroupAndName
                     Dim ev As Classes.EventClass = Nothing
@@ -266,7 +265,6 @@ trynext:
                     Try
                         SyncLock EventListSL.SyncRoot
                             For Each de As DictionaryEntry In EventListSL
-                                ev = Nothing
                                 ev = CType(de.Value, Classes.EventClass)
                                 If ev IsNot Nothing AndAlso CType(Param, String).ToLower.Trim = ev.Name.ToLower.Trim Then
                                     found = True
@@ -364,7 +362,6 @@ trynext:
 
             If RQType = DeviceList_Request.Delete_Device Then
                 Dim Locx As Classes.DeviceClass = Nothing
-                Locx = Nothing
                 Try
                     ' Param is converted to text for the key, so both "42" and 42 find "K42".
                     Locx = CType(DeviceListSL("K" + CType(Param, String).Trim), Classes.DeviceClass)
@@ -440,8 +437,7 @@ trynext:
             End If
 
             If RQType = DeviceList_Request.Get_Enumerator Then
-                Dim Counter As New clsDeviceEnumeration
-                Return Counter
+                Return New clsDeviceEnumeration
             End If
 
             If RQType = DeviceList_Request.z_Clear_Device_List Then
@@ -790,8 +786,7 @@ trynext:
 
         Public ReadOnly Property value() As String
             Get
-                Dim s As String = m_arrString.ToString
-                Return s
+                Return m_arrString.ToString
             End Get
         End Property
 
