@@ -38,17 +38,12 @@ namespace ADODB
             // Event interface ID given as sixteen raw bytes in the Guid byte-array layout. It
             // selects which connection point the container returns, so every sink advised through
             // it must implement that interface.
-            System.Guid riid = new System.Guid(new byte[] { (byte) 0, (byte) 4, (byte) 0,
-                (byte) 0, (byte) 0, (byte) 0, (byte) 16, (byte) 0, (byte) 128,
-                (byte) 0, (byte) 0, (byte) 170, (byte) 0, (byte) 109, (byte) 46,
-                (byte) 164 });
+            System.Guid riid = new System.Guid(new byte[] { 0, 4, 0, 0, 0, 0, 16, 0, 128, 0, 0, 170, 0, 109, 46, 164 });
             // A failing HRESULT surfaces as an exception here, leaving both fields below
             // unchanged, so the next add tries the lookup again.
             m_ConnectionPointContainer.FindConnectionPoint(ref riid,
                 out connectionPointLocal);
-            this.m_ConnectionPoint =
-                (System.Runtime.InteropServices.ComTypes.IConnectionPoint)
-                connectionPointLocal;
+            this.m_ConnectionPoint = connectionPointLocal;
             // The list is created fresh and only together with the connection point, so the two
             // fields are either both null or both set.
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
@@ -104,34 +99,34 @@ namespace ADODB
                 {
                     // The count is read before any removal. The loop ends on the first match, so
                     // the indexes that RemoveAt shifts are never used.
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            ADODB.ConnectionEvents_SinkHelper _local =
+                            ADODB.ConnectionEvents_SinkHelper sinkHelper =
                                 ((ADODB.ConnectionEvents_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
+                                m_aEventSinkHelpers[index]);
                             // Delegate equality compares target and method, so a new delegate
                             // wrapping the same method on the same object still matches. The ?:
                             // form just yields the Equals result.
-                            if (((_local.m_InfoMessageDelegate != null) && 
-                                ((_local.m_InfoMessageDelegate.Equals(param0)
+                            if (((sinkHelper.m_InfoMessageDelegate != null) && 
+                                ((sinkHelper.m_InfoMessageDelegate.Equals(param0)
                                 ? 1
                                 : 0) != 0)))
                             {
                                 // Only the first matching sink is removed, so duplicates added
                                 // earlier stay advised.
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 // Unadvise follows RemoveAt, so even if it throws, the sink is
                                 // already out of the list.
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
+                                    sinkHelper.m_dwCookie);
                                 // Example: with 3 sinks the saved count is 3, so the method
                                 // returns leaving 2. With 1 sink the count is 1 and the list is
                                 // now empty, so the connection point is released below.
-                                if ((_eventSinkCount > 1))
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -144,9 +139,9 @@ namespace ADODB
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }
@@ -196,32 +191,32 @@ namespace ADODB
             {
                 if ((this.m_aEventSinkHelpers != null))
                 {
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            ADODB.ConnectionEvents_SinkHelper _local =
+                            ADODB.ConnectionEvents_SinkHelper sinkHelper =
                                 ((ADODB.ConnectionEvents_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
+                                m_aEventSinkHelpers[index]);
                             // Sinks created by other add methods have this field null and are
                             // skipped by the first test.
-                            if (((_local.m_BeginTransCompleteDelegate != null)
-                                && ((_local.m_BeginTransCompleteDelegate.Equals(
+                            if (((sinkHelper.m_BeginTransCompleteDelegate != null)
+                                && ((sinkHelper.m_BeginTransCompleteDelegate.Equals(
                                 param0)
                                 ? 1
                                 : 0) != 0)))
                             {
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
+                                    sinkHelper.m_dwCookie);
                                 // The release depends on the count before RemoveAt, so it happens
                                 // only when this was the last sink of any event, not the last of
                                 // this event. Example: with one InfoMessage and one
                                 // BeginTransComplete sink, removing the latter keeps the
                                 // connection point.
-                                if ((_eventSinkCount > 1))
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -231,9 +226,9 @@ namespace ADODB
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }
@@ -283,27 +278,27 @@ namespace ADODB
             {
                 if ((this.m_aEventSinkHelpers != null))
                 {
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            ADODB.ConnectionEvents_SinkHelper _local =
+                            ADODB.ConnectionEvents_SinkHelper sinkHelper =
                                 ((ADODB.ConnectionEvents_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
-                            if (((_local.m_CommitTransCompleteDelegate != null)
-                                && ((_local.m_CommitTransCompleteDelegate.
+                                m_aEventSinkHelpers[index]);
+                            if (((sinkHelper.m_CommitTransCompleteDelegate != null)
+                                && ((sinkHelper.m_CommitTransCompleteDelegate.
                                 Equals(param0)
                                 ? 1
                                 : 0) != 0)))
                             {
                                 // RemoveAt shifts later sinks down by one, which does not matter
                                 // because the method returns right after.
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
-                                if ((_eventSinkCount > 1))
+                                    sinkHelper.m_dwCookie);
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -313,9 +308,9 @@ namespace ADODB
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }
@@ -363,26 +358,26 @@ namespace ADODB
             {
                 if ((this.m_aEventSinkHelpers != null))
                 {
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            ADODB.ConnectionEvents_SinkHelper _local =
+                            ADODB.ConnectionEvents_SinkHelper sinkHelper =
                                 ((ADODB.ConnectionEvents_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
-                            if (((_local.m_RollbackTransCompleteDelegate !=
+                                m_aEventSinkHelpers[index]);
+                            if (((sinkHelper.m_RollbackTransCompleteDelegate !=
                                 null)
-                                && ((_local.m_RollbackTransCompleteDelegate.
+                                && ((sinkHelper.m_RollbackTransCompleteDelegate.
                                 Equals(param0)
                                 ? 1
                                 : 0) != 0)))
                             {
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
-                                if ((_eventSinkCount > 1))
+                                    sinkHelper.m_dwCookie);
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -394,9 +389,9 @@ namespace ADODB
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }
@@ -443,24 +438,24 @@ namespace ADODB
             {
                 if ((this.m_aEventSinkHelpers != null))
                 {
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            ADODB.ConnectionEvents_SinkHelper _local =
+                            ADODB.ConnectionEvents_SinkHelper sinkHelper =
                                 ((ADODB.ConnectionEvents_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
-                            if (((_local.m_WillExecuteDelegate != null) && 
-                                ((_local.m_WillExecuteDelegate.Equals(param0)
+                                m_aEventSinkHelpers[index]);
+                            if (((sinkHelper.m_WillExecuteDelegate != null) && 
+                                ((sinkHelper.m_WillExecuteDelegate.Equals(param0)
                                 ? 1
                                 : 0) != 0)))
                             {
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
-                                if ((_eventSinkCount > 1))
+                                    sinkHelper.m_dwCookie);
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -470,9 +465,9 @@ namespace ADODB
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }
@@ -520,24 +515,24 @@ namespace ADODB
             {
                 if ((this.m_aEventSinkHelpers != null))
                 {
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            ADODB.ConnectionEvents_SinkHelper _local =
+                            ADODB.ConnectionEvents_SinkHelper sinkHelper =
                                 ((ADODB.ConnectionEvents_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
-                            if (((_local.m_ExecuteCompleteDelegate != null) &&
-                                ((_local.m_ExecuteCompleteDelegate.Equals(param0)
+                                m_aEventSinkHelpers[index]);
+                            if (((sinkHelper.m_ExecuteCompleteDelegate != null) &&
+                                ((sinkHelper.m_ExecuteCompleteDelegate.Equals(param0)
                                 ? 1
                                 : 0) != 0)))
                             {
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
-                                if ((_eventSinkCount > 1))
+                                    sinkHelper.m_dwCookie);
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -550,9 +545,9 @@ namespace ADODB
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }
@@ -600,26 +595,26 @@ namespace ADODB
             {
                 if ((this.m_aEventSinkHelpers != null))
                 {
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            ADODB.ConnectionEvents_SinkHelper _local =
+                            ADODB.ConnectionEvents_SinkHelper sinkHelper =
                                 ((ADODB.ConnectionEvents_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
-                            if (((_local.m_WillConnectDelegate != null) && 
-                                ((_local.m_WillConnectDelegate.Equals(param0)
+                                m_aEventSinkHelpers[index]);
+                            if (((sinkHelper.m_WillConnectDelegate != null) && 
+                                ((sinkHelper.m_WillConnectDelegate.Equals(param0)
                                 ? 1
                                 : 0) != 0)))
                             {
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
+                                    sinkHelper.m_dwCookie);
                                 // A count of 2 here means one sink remains after removal, so the
                                 // connection point stays; a count of 1 means none remain.
-                                if ((_eventSinkCount > 1))
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -629,9 +624,9 @@ namespace ADODB
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }
@@ -678,24 +673,24 @@ namespace ADODB
             {
                 if ((this.m_aEventSinkHelpers != null))
                 {
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            ADODB.ConnectionEvents_SinkHelper _local =
+                            ADODB.ConnectionEvents_SinkHelper sinkHelper =
                                 ((ADODB.ConnectionEvents_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
-                            if (((_local.m_ConnectCompleteDelegate != null) &&
-                                ((_local.m_ConnectCompleteDelegate.Equals(param0)
+                                m_aEventSinkHelpers[index]);
+                            if (((sinkHelper.m_ConnectCompleteDelegate != null) &&
+                                ((sinkHelper.m_ConnectCompleteDelegate.Equals(param0)
                                 ? 1
                                 : 0) != 0)))
                             {
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
-                                if ((_eventSinkCount > 1))
+                                    sinkHelper.m_dwCookie);
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -705,9 +700,9 @@ namespace ADODB
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }
@@ -754,24 +749,24 @@ namespace ADODB
             {
                 if ((this.m_aEventSinkHelpers != null))
                 {
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            ADODB.ConnectionEvents_SinkHelper _local =
+                            ADODB.ConnectionEvents_SinkHelper sinkHelper =
                                 ((ADODB.ConnectionEvents_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
-                            if (((_local.m_DisconnectDelegate != null) && 
-                                ((_local.m_DisconnectDelegate.Equals(param0)
+                                m_aEventSinkHelpers[index]);
+                            if (((sinkHelper.m_DisconnectDelegate != null) && 
+                                ((sinkHelper.m_DisconnectDelegate.Equals(param0)
                                 ? 1
                                 : 0) != 0)))
                             {
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
-                                if ((_eventSinkCount > 1))
+                                    sinkHelper.m_dwCookie);
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -781,9 +776,9 @@ namespace ADODB
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }

@@ -149,7 +149,7 @@ namespace ADODB {
             IConnectionPoint pCP;
             Guid tmp = new Guid("00000266-0000-0010-8000-00AA006D2EA4");
             m_ConnectionPointContainer.FindConnectionPoint(ref tmp, out pCP);
-            m_ConnectionPoint = ((IConnectionPoint)(pCP));
+            m_ConnectionPoint = pCP;
             m_aEventSinkHelpers = new ArrayList();
         }
         

@@ -23,15 +23,10 @@ namespace MSScriptControl
             System.Runtime.InteropServices.ComTypes.IConnectionPoint connectionPointLocal = null;
             // Event interface ID given as sixteen raw bytes. The connection point found for it is
             // shared by Error and Timeout subscriptions.
-            System.Guid riid = new System.Guid(new byte[] { (byte) 96, (byte) 125, (byte) 22,
-                (byte) 139, (byte) 5, (byte) 134, (byte) 208, (byte) 17,
-                (byte) 171, (byte) 203, (byte) 0, (byte) 160, (byte) 201,
-                (byte) 15, (byte) 255, (byte) 192 });
+            System.Guid riid = new System.Guid(new byte[] { 96, 125, 22, 139, 5, 134, 208, 17, 171, 203, 0, 160, 201, 15, 255, 192 });
             this.m_ConnectionPointContainer.FindConnectionPoint(ref riid,
                 out connectionPointLocal);
-            this.m_ConnectionPoint =
-                (System.Runtime.InteropServices.ComTypes.IConnectionPoint)
-                connectionPointLocal;
+            this.m_ConnectionPoint = connectionPointLocal;
             // Created only alongside the connection point, so the two fields are either both null
             // or both set.
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
@@ -77,28 +72,28 @@ namespace MSScriptControl
             {
                 if ((this.m_aEventSinkHelpers != null))
                 {
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            MSScriptControl.DScriptControlSource_SinkHelper _local =
+                            MSScriptControl.DScriptControlSource_SinkHelper sinkHelper =
                                 ((MSScriptControl.DScriptControlSource_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
+                                m_aEventSinkHelpers[index]);
                             // Sinks from add_Timeout have a null Error field and are skipped.
-                            if (((_local.m_ErrorDelegate != null) && ((_local.m_ErrorDelegate.
+                            if (((sinkHelper.m_ErrorDelegate != null) && ((sinkHelper.m_ErrorDelegate.
                                 Equals(param0)
                                 ? 1
                                 : 0) != 0)))
                             {
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
+                                    sinkHelper.m_dwCookie);
                                 // The count was taken before RemoveAt. A count of 2 or more means
                                 // other sinks still use the connection point; exactly 1 means this
                                 // was the last, so it is released.
-                                if ((_eventSinkCount > 1))
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -108,9 +103,9 @@ namespace MSScriptControl
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }
@@ -158,24 +153,24 @@ namespace MSScriptControl
             {
                 if ((this.m_aEventSinkHelpers != null))
                 {
-                    int _eventSinkCount = this.m_aEventSinkHelpers.Count;
-                    int _index_a = 0;
-                    if ((0 < _eventSinkCount))
+                    int count = this.m_aEventSinkHelpers.Count;
+                    int index = 0;
+                    if ((0 < count))
                     {
                         do
                         {
-                            MSScriptControl.DScriptControlSource_SinkHelper _local =
+                            MSScriptControl.DScriptControlSource_SinkHelper sinkHelper =
                                 ((MSScriptControl.DScriptControlSource_SinkHelper)
-                                m_aEventSinkHelpers[_index_a]);
-                            if (((_local.m_TimeoutDelegate != null) && 
-                                ((_local.m_TimeoutDelegate.Equals(param0)
+                                m_aEventSinkHelpers[index]);
+                            if (((sinkHelper.m_TimeoutDelegate != null) && 
+                                ((sinkHelper.m_TimeoutDelegate.Equals(param0)
                                 ? 1
                                 : 0) != 0)))
                             {
-                                this.m_aEventSinkHelpers.RemoveAt(_index_a);
+                                this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(
-                                    _local.m_dwCookie);
-                                if ((_eventSinkCount > 1))
+                                    sinkHelper.m_dwCookie);
+                                if ((count > 1))
                                 {
                                     return;
                                 }
@@ -187,9 +182,9 @@ namespace MSScriptControl
                                 this.m_aEventSinkHelpers = null;
                                 return;
                             }
-                            _index_a++;
+                            index++;
                         } 
-                        while ((_index_a < _eventSinkCount));
+                        while ((index < count));
                     }
                 }
             }

@@ -150,7 +150,7 @@ namespace SCPHCTRLLib
             // If the container has no connection point for this identifier, the COM call fails and
             // the exception leaves add before any helper is advised or stored.
             this.m_ConnectionPointContainer.FindConnectionPoint(ref iid, out pCP);
-            this.m_ConnectionPoint = ((global::System.Runtime.InteropServices.ComTypes.IConnectionPoint)(pCP));
+            this.m_ConnectionPoint = pCP;
             // A new list is made on every Init, so helpers from an earlier, fully emptied cycle
             // are never mixed with new ones.
             this.m_aEventSinkHelpers = new global::System.Collections.ArrayList();

@@ -13,7 +13,7 @@ namespace SpeechLib
             IConnectionPoint pCP;
             Guid tmpGuid = new Guid(new byte[] { 209, 172, 114, 163, 239, 59, 189, 75, 143, 251, 203, 62, 43, 65, 106, 248 });
             m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out pCP);
-            m_ConnectionPoint = (IConnectionPoint)pCP;
+            m_ConnectionPoint = pCP;
 
             m_aEventSinkHelpers = new System.Collections.ArrayList();
             return;

@@ -79,7 +79,7 @@ namespace hsrecord2
             // container.
             global::System.Guid iid = new global::System.Guid(new byte[] { 16, 171, 224, 189, 92, 43, 177, 65, 151, 156, 89, 51, 26, 106, 124, 39 });
             this.m_ConnectionPointContainer.FindConnectionPoint(ref iid, out pCP);
-            this.m_ConnectionPoint = ((global::System.Runtime.InteropServices.ComTypes.IConnectionPoint)(pCP));
+            this.m_ConnectionPoint = pCP;
             this.m_aEventSinkHelpers = new global::System.Collections.ArrayList();
         }
 
