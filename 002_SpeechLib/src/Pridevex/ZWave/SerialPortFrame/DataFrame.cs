@@ -30,7 +30,7 @@ namespace Pridevex.ZWave.SerialPortFrame
 
             mFrameBuffer= new byte[dataLength + 5]; // SOF + LENGTH + TYPE + CMD + CHECKSUM = 5
             mFrameBuffer[0] = SerialAPIConstants.SOF;
-            mFrameBuffer[1] = (byte)(dataLength + 3); // Type + command + checksum is added to the length
+            mFrameBuffer[FRAME_INDEX_LENGTH] = (byte)(dataLength + 3); // Type + command + checksum is added to the length
             mFrameBuffer[FRAME_INDEX_PAYLOAD + dataLength] = calculateChecksum();
         }
 

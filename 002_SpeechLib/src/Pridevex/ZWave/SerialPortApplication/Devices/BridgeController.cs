@@ -207,7 +207,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
 					{
                         SessionLayer.ExecuteNonRequest(FUNC_ID_ZW_SET_SLAVE_LEARN_MODE, new byte[] { nodeId, Convert.ToByte(learnMode), SessionLayer.SequenceNumber });
 					}
-					WaitOneSignalResponseReceived((int)0X3E8, true);
+					WaitOneSignalResponseReceived(1000, true);
 					// Here the sequence number was not auto-incremented, so it has to be done now to synchronize the session layer.
 					// Otherwise if right after this operation there is another operation requiring to know the session layer's
 					// sequence number (e.g. find indication status), then the sequence number used to asociate the response

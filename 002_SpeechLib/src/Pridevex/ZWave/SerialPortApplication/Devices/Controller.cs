@@ -675,8 +675,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
         public byte[] GetRoutingInfo(byte nodeId, byte removeBad, byte removeNonReps)
         {
             LogTopSession();
-            byte[] data = SessionLayer.ExecuteRequest(GET_ROUTING_TABLE_LINE, new byte[] { nodeId, removeBad, removeNonReps, SessionLayer.SequenceNumber });
-            return data;
+            return SessionLayer.ExecuteRequest(GET_ROUTING_TABLE_LINE, new byte[] { nodeId, removeBad, removeNonReps, SessionLayer.SequenceNumber });
         }
 
         /// <summary>
@@ -1091,7 +1090,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
                         NodeStatuses nodeAddStatus = (NodeStatuses)args.Data[1];
                         if (NodeStatusChangedFunc != null)
                         {
-                            NodeStatusChangedFunc(new NodeStatusChangedEventArgs(args.Data, (byte)(0), (CommandTypes)args.CommandType, nodeAddStatus));
+                            NodeStatusChangedFunc(new NodeStatusChangedEventArgs(args.Data, 0, (CommandTypes)args.CommandType, nodeAddStatus));
                         }
                         switch (nodeAddStatus)
                         {
@@ -1297,7 +1296,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
                             status = (FailedNodeStatus)(args.Data[1]);
                             if (FailedNodeStatusChangedFunc != null)
                             {
-                                FailedNodeStatusChangedFunc(new FailedNodeStatusChangedEventArgs(args.Data, (byte)(0), (CommandTypes)args.CommandType, status, false));
+                                FailedNodeStatusChangedFunc(new FailedNodeStatusChangedEventArgs(args.Data, 0, (CommandTypes)args.CommandType, status, false));
                             }
                         }
                         else
@@ -1305,7 +1304,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
                             status = (FailedNodeStatus)(args.Data[0]);
                             if (FailedNodeStatusChangedFunc != null)
                             {
-                                FailedNodeStatusChangedFunc(new FailedNodeStatusChangedEventArgs(args.Data, (byte)(0), (CommandTypes)args.CommandType, status, true));
+                                FailedNodeStatusChangedFunc(new FailedNodeStatusChangedEventArgs(args.Data, 0, (CommandTypes)args.CommandType, status, true));
                             }
                         }
                         switch (status)

@@ -1510,7 +1510,7 @@ namespace Pridevex.ZWave.SerialPortApplication.Devices
 				if (response.Length == 2 && response[0] == (byte)SpiCommandRetrunValues.Ok && response[1] == sequence)
 				{
 					Thread.Sleep(250);
-					byte checksum = (byte)0xFF;
+					byte checksum = 0xFF;
 					byte[] serialStream = new byte[4];
 					serialStream[0] = 0xA5;
 					serialStream[1] = 0xFE;
