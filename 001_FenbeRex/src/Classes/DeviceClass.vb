@@ -248,7 +248,7 @@ Public Class DeviceClass
 
         Try
             asc_val = Asc(HC.Trim.ToUpper)
-            If asc_val >= 35 And asc_val < 97 Then
+            If asc_val >= Device_Constants.FIRST_HC And asc_val < 97 Then
                 If asc_val >= 48 And asc_val <= 57 Then
                     'This is a character between 0 and 9
                     Return False
@@ -279,7 +279,7 @@ Public Class DeviceClass
         Try
             asc_val = Val(DC.Trim)
 
-            If asc_val > 0 And asc_val <= 99 Then
+            If asc_val > 0 And asc_val <= Device_Constants.MAX_DEVICE_CODES Then
                 Return True
             Else
                 Return False
